@@ -5,11 +5,9 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 
 ''' <summary>
-''' Must stay equal to ClassId. COM clients bind to these GUIDs, so changing either one breaks
-''' existing registrations.
+''' ComClass gives the class ClassId and its interface InterfaceId. COM clients bind to these
+''' GUIDs, so changing either one breaks existing registrations.
 ''' </summary>
-<Guid("C31383C6-F05A-4e4f-9CDD-A78068B618D1")> _
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass(CNetText.ClassId, CNetText.InterfaceId)> _
 Public Class CNetText
 

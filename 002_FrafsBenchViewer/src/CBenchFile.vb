@@ -280,7 +280,7 @@ Public Class CBenchFile
                         Try
                             ' The invariant culture means "15341.658" parses the same on every
                             ' system locale.
-                            rTime = Double.Parse(fields(TimeColumn), oProv)
+                            rTime = Double.Parse(fields(TimeColumn), oProv) * TimeScaleFactor
                         Catch ex As Exception
                             If IgnoreInvalidLines = True Then Continue While
                             RaiseEvent ErrorMessage(sT_("%1 - file error (2) at line %2 (invalid data '%3')", _

@@ -120,11 +120,11 @@ Partial Friend Class _frm_BenchViewer
         ToolStripManager.Renderer = rnd
 
         ' init chart objects - okay to put this here since InitializeComponent has been called
-        m_chtTime = New CBenchChart(CBenchChart.eChartTypes.ectTime, picTime, sT_("Time"))
+        m_chtTime = New CBenchChart(CBenchChart.eChartTypes.ctTime, picTime, sT_("Time"))
         ' All three charts are given picTime, so they share one picture box. m_pCht decides which
         ' of them is the one in view.
-        m_chtFPS = New CBenchChart(CBenchChart.eChartTypes.ectFPS, picTime, sT_("FPS"))
-        m_chtRank = New CBenchChart(CBenchChart.eChartTypes.ectRank, picTime, sT_("Rank"))
+        m_chtFPS = New CBenchChart(CBenchChart.eChartTypes.ctFPS, picTime, sT_("FPS"))
+        m_chtRank = New CBenchChart(CBenchChart.eChartTypes.ctRank, picTime, sT_("Rank"))
 
         ' keep track of all charts, chart types
         m_chts(0) = m_chtTime
