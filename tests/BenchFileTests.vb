@@ -1,0 +1,61 @@
+Public Class BenchFileTests
+
+    <Fact>
+    Public Sub OpeningAFileShowsTheTimeChartAndItsStatistics()
+        Dim f As _frm_BenchViewer = OpenForm(200)
+        Try
+            Dim file As CBenchFile = DirectCast(Field(f, "m_file"), CBenchFile)
+            Assert.True(file.initialized)
+            Assert.Equal(199, file.count)
+            Assert.Equal("form", file.filename)
+            Assert.Equal("form - Frafs Bench Viewer", f.Text)
+            Dim cht As CBenchChart = Chart(f)
+            Assert.True(cht.initialized)
+            Assert.Equal(CBenchChart.eChartTypes.ctTime, cht.chartType)
+            Dim stats As CBenchStats = file.GetStats(0, file.count - 1)
+            ' 199 frame times, 19 of them 40 ms; the average spans the first to the last time stamp
+            Assert.Equal((2560.0 - 10.0) / 199, stats.rAvgTime, 6)
+            Assert.Equal(40.0, stats.r1PctTime)
+            Assert.Equal(19, stats.iCountLong)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+End Class
+
+Public Class RefusedFileTests
+
+    Private m_errors As New List(Of String)
+
+    Private Function Load(ByVal path As String) As CBenchFile
+        Dim file As New CBenchFile
+        AddHandler file.ErrorMessage, Sub(s) m_errors.Add(s)
+        file.InitFromFile(path, True, 1, False, False, False, 0, 1.0)
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub TimesThatGoBackwardsAreRefused()
+        Dim times As List(Of Double) = Steady(100)
+        times(50) = 1.0
+        Dim file As CBenchFile = Load(WriteBench("back frametimes.csv", times))
+        Assert.False(file.initialized)
+        Assert.Contains("non-ascending", m_errors.Single())
+    End Sub
+
+    <Fact>
+    Public Sub WrongExtensionEmptyFileAndTooFewFramesAreRefused()
+        Dim wrong As String = WriteBench("bench.dat", Steady(100))
+        Assert.False(Load(wrong).initialized)
+        Assert.Contains("'.csv' or '.txt' files only", m_errors.Last())
+        Dim empty As String = IO.Path.Combine(Dir, "empty.csv")
+        IO.File.WriteAllText(empty, "")
+        Assert.False(Load(empty).initialized)
+        Assert.Contains("empty file", m_errors.Last())
+        ' 32 frames give 31 frame times: one short of the minimum
+        Assert.False(Load(WriteBench("short.csv", Steady(32))).initialized)
+        Assert.True(Load(WriteBench("enough.csv", Steady(33))).initialized)
+    End Sub
+
+End Class
