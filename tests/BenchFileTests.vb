@@ -59,3 +59,41 @@ Public Class RefusedFileTests
     End Sub
 
 End Class
+
+Public Class ParseTests
+
+    <Fact>
+    Public Sub TimeScaleTurnsSecondsIntoMilliseconds()
+        Dim secs As List(Of Double) = Steady(100).Select(Function(t) t / 1000).ToList()
+        Dim file As New CBenchFile
+        file.InitFromFile(WriteBench("secs.csv", secs), True, 1, False, False, True, 0, 1000)
+        Assert.True(file.initialized)
+        Assert.Equal(10.0, file(0), 6)
+        Assert.Equal(40.0, file(9), 6)
+    End Sub
+
+    <Fact>
+    Public Sub AShortcutOpensItsTarget()
+        Dim target As String = WriteBench("linked frametimes.csv", Steady(100))
+        ' a shell link: header with HasLinkInfo, then link information naming the local path
+        Dim lnk As New List(Of Byte)(New Byte(&H4B) {})
+        lnk.AddRange(BitConverter.GetBytes(0))
+        Dim path As Byte() = Text.Encoding.Default.GetBytes(target & ChrW(0))
+        Dim info As New List(Of Byte)
+        For Each v As Integer In {&H1C + path.Length + 1, &H1C, 1, 0, &H1C, 0, &H1C + path.Length}
+            info.AddRange(BitConverter.GetBytes(v))
+        Next
+        info.AddRange(path)
+        info.Add(0)
+        Dim data As Byte() = lnk.Take(&H4C).Concat(info).ToArray()
+        BitConverter.GetBytes(&H4C).CopyTo(data, 0)
+        BitConverter.GetBytes(2).CopyTo(data, &H14)
+        Dim lnkPath As String = IO.Path.Combine(Dir, "bench.lnk")
+        IO.File.WriteAllBytes(lnkPath, data)
+        Dim file As New CBenchFile
+        file.InitFromFile(lnkPath, True, 1, False, False, True, 0, 1.0)
+        Assert.True(file.initialized)
+        Assert.Equal(target, file.path)
+    End Sub
+
+End Class
