@@ -110,6 +110,7 @@ Partial Class _frm_BenchViewer
         xSetPrefs()
 
         xResetForm()
+        xSetMouseRects()
 
         ' Only the first command-line argument is opened. Returning skips the automatic folder
         ' open.
@@ -128,6 +129,21 @@ Partial Class _frm_BenchViewer
 
     Private Sub frm_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
         If m_closing Then Return
+        xSetMouseRects()
+    End Sub
+
+    ' The mouse rectangles follow the visible chart's geometry: the plot above the x axis, the
+    ' left margin beside it, and the strip under the x axis split into its left and right halves.
+    Private Sub xSetMouseRects()
+        Dim c As CBenchChart = m_chts(m_pCht)
+        If c Is Nothing Then Return
+        Dim axisY As Single = c.pictureBoxCtl.Height - 2 * c.plotMarginY
+        Dim half As Single = 0.5F * c.plotWidth
+        Dim stripH As Single = c.pictureBoxCtl.Height - axisY
+        m_rects(er.main) = New RectangleF(c.plotMarginX1, 0, c.plotWidth, axisY)
+        m_rects(er.maxV) = New RectangleF(0, 0, c.plotMarginX1, axisY)
+        m_rects(er.minH) = New RectangleF(c.plotMarginX1, axisY, half, stripH)
+        m_rects(er.maxH) = New RectangleF(c.plotMarginX1 + half, axisY, half, stripH)
     End Sub
 
     Private Sub grpHScaleBtnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles grpHScaleBtnOK.MouseClick, grpHScaleBtnOK.Click

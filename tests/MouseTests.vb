@@ -1,0 +1,32 @@
+Public Class MouseTests
+
+    Private Shared Sub Mouse(ByVal f As _frm_BenchViewer, ByVal handler As String, ByVal x As Single, ByVal y As Single)
+        Call_(f, handler, f.picTime, New MouseEventArgs(MouseButtons.Left, 1, CInt(x), CInt(y), 0))
+    End Sub
+
+    <Fact>
+    Public Sub DraggingTheLowerLeftMarginTrimsTheStartAndUndoRestoresIt()
+        Dim f As _frm_BenchViewer = OpenForm(400)
+        Try
+            Dim rects As RectangleF() = DirectCast(Field(f, "m_rects"), RectangleF())
+            Dim main As RectangleF = rects(_frm_BenchViewer.er.main)
+            Assert.Equal(_frm_BenchViewer.er.main, Call_(f, "xMouseRect", main.X + 10, main.Y + 10))
+            Dim minH As RectangleF = rects(_frm_BenchViewer.er.minH)
+            Assert.True(minH.Top >= main.Bottom AndAlso minH.Height > 0)
+            Dim x As Single = minH.Right - 5, y As Single = minH.Top + minH.Height / 2
+            Mouse(f, "pic_MouseDown", x, y)
+            Mouse(f, "pic_MouseMove", x - 50, y)
+            Mouse(f, "pic_MouseMove", x - 100, y)
+            Mouse(f, "pic_MouseUp", x - 100, y)
+            Assert.True(Chart(f).visibleFrameMin > 0)
+            ' each step of the drag keeps its own undo entry
+            For i As Integer = 1 To 10
+                If Chart(f).canUndo Then Key(f, Keys.Control Or Keys.Z)
+            Next
+            Assert.Equal(0, Chart(f).visibleFrameMin)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+End Class
