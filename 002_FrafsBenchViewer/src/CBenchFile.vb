@@ -662,7 +662,7 @@ Public Class CBenchFile
         '
         ' convert to relative time; force result to be in the range to be searched
         dblTime -= m_rStartTime
-        dblTime = Math.Min(Math.Max(Me.StartTime, dblTime), Me.StartTime + totalTime)
+        dblTime = Math.Min(Math.Max(0, dblTime), totalTime)
 
         ' force and adjust range to reasonable values
         firstFrame = Math.Min(Math.Max(0, firstFrame), Me.count - 1)

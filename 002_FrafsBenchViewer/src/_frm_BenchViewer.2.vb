@@ -301,17 +301,28 @@ Partial Friend Class _frm_BenchViewer
         If Not m_chts(m_pCht).initialized Then Exit Sub
 
         ' set the new scale!
+        Dim duration As Double ' ms of file time from the first visible frame
         With Me
             If sender Is .ctxItemStdH_Long Then
-                ' Long
+                ' Long: 10 minutes
+                duration = 600000
             ElseIf sender Is .ctxItemStdH_Med Then
-                ' Medium
+                ' Medium: 1 minute
+                duration = 60000
             ElseIf sender Is .ctxItemStdH_Short Then
-                ' Short
+                ' Short: 10 seconds
+                duration = 10000
             Else
                 DebugAssert(False, "ctxItemHScale_Click: invalid option")
+                Exit Sub
             End If
         End With
+        Dim chart As CBenchChart = m_chts(m_pCht)
+        chart.AddUndo(True)
+        chart.visibleFrameMax = m_file.FrameFromTime(m_file.frameTime(chart.visibleFrameMin) + duration)
+        HScrollCht.LargeChange = chart.visibleFrameMax - chart.visibleFrameMin
+        HScrollCht.Value = chart.visibleFrameMin
+        xRefreshPicturebox(chart.pictureBoxCtl)
     End Sub
 
     ' ===========================================================================================
@@ -330,19 +341,26 @@ Partial Friend Class _frm_BenchViewer
         If Not m_chts(m_pCht).initialized Then Exit Sub
 
         ' set the new scale!
+        Dim chart As CBenchChart = m_chts(m_pCht)
+        chart.AddUndo(False)
         With Me
             If sender Is .ctxItemStdV_Max480 Then
                 ' 480 max
+                chart.visibleFPSMax = 480
             ElseIf sender Is .ctxItemStdV_Max120 Then
                 ' 120 max
+                chart.visibleFPSMax = 120
             ElseIf sender Is .ctxItemStdV_Min30 Then
-                ' 30% of the max
+                ' max time is that of 30 FPS
+                chart.visibleDiffTimeMax = Fps2Time(30)
             ElseIf sender Is .ctxItemStdV_Min10 Then
-                ' 10% of the max
+                ' max time is that of 10 FPS
+                chart.visibleDiffTimeMax = Fps2Time(10)
             Else
                 DebugAssert(False, "ctxItemVScale_Click: invalid option")
             End If
         End With
+        xRefreshPicturebox(chart.pictureBoxCtl)
     End Sub
 
     ' ===========================================================================================

@@ -23,6 +23,9 @@ Partial Class _frm_BenchViewer
                     xShowScaleForm(TriState.True, TriState.False)
                     xUpdateScaleFormValuesH()
                 End If
+            ElseIf .KeyCode = Keys.B Then
+                .SuppressKeyPress = True
+                xExploreBench(False, False, False, "")
             ElseIf .KeyCode = Keys.Left Then
                 xPan(False, False)
                 .SuppressKeyPress = True
