@@ -6,6 +6,7 @@ Public Class ScaleMenuTests
         Try
             Dim c As CBenchChart = Chart(f)
             Dim file As CBenchFile = c.file
+            Assert.True(f.ctxItemStdH.Available AndAlso f.ctxItemStdV_Min30.Available)
             Click(f, "ctxItemHScale_Click", f.ctxItemStdH_Short)
             Dim span As Double = file.frameTime(c.visibleFrameMax) - file.frameTime(c.visibleFrameMin)
             Assert.InRange(span, 10000 - 40, 10000 + 40)

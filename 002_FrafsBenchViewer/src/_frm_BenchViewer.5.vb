@@ -50,8 +50,9 @@ Partial Friend Class _frm_BenchViewer
         Const FN As String = "xSelectChart"
 
         ' Reselecting the current chart does nothing. The dialogs stay open and the status is
-        ' kept.
-        If (Index = m_pCht) Then
+        ' kept. The scale items of the context menu start hidden, so the first selection after a
+        ' load still shows the time chart's items.
+        If (Index = m_pCht) AndAlso (Me.ctxItemStdH.Visible OrElse m_pCht = eCharts.ecRank) Then
             Exit Sub
         End If
 
