@@ -59,7 +59,9 @@ Partial Friend Class _frm_BenchViewer
 
                 'note that this erases the background of the bitmap (or color it white?)
                 .DrawToBitmap(bm, New Rectangle(0, 0, bm.Width, bm.Height))
-                Clipboard.SetImage(bm)
+                ' The clipboard may read the image after this returns (Mono does), so it gets a
+                ' copy that the Finally block does not dispose.
+                Clipboard.SetImage(CType(bm.Clone(), Image))
                 xSetStatus(sT_("chart image is on the clipboard"), -1, False)
             End With
         Catch ex As Exception
