@@ -61,7 +61,7 @@ Friend Module modRegUtils
                     hgt = CInt(Val(GetSetting(AppTitle, .Name, "Height", CStr(.Height))))
                 End If
                 SetFormLocation(frm, posX, posY, wid, hgt)
-                .WindowState = CInt(Val(GetSetting(AppTitle, .Name, "state", CStr(.WindowState))))
+                .WindowState = CInt(Val(GetSetting(AppTitle, .Name, "State", CStr(.WindowState))))
             End With
         Catch ex
             DebugAssert(False, "")
