@@ -52,7 +52,7 @@ End Class
 Public Class BenchFolderTests
 
     ''' <summary>Puts a file manager on PATH that records the folder it is asked to open.</summary>
-    Private Function FakeExplorer() As String
+    Friend Shared Function FakeExplorer() As String
         Dim bin As String = IO.Path.Combine(Dir, "bin")
         IO.Directory.CreateDirectory(bin)
         Dim log As String = IO.Path.Combine(Dir, "explorer.log")
@@ -65,7 +65,7 @@ Public Class BenchFolderTests
         Return log
     End Function
 
-    Private Function Opened(ByVal log As String) As String
+    Friend Shared Function Opened(ByVal log As String) As String
         For i As Integer = 1 To 50
             If IO.File.Exists(log) AndAlso IO.File.ReadAllText(log).Length > 0 Then Return IO.File.ReadAllText(log).Trim()
             Threading.Thread.Sleep(100)

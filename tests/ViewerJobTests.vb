@@ -1,0 +1,194 @@
+Public Class ViewerJobTests
+
+    Private Shared Function UndoCount(ByVal c As CBenchChart) As Integer
+        Return DirectCast(Field(c, "m_undoListX"), ICollection).Count + DirectCast(Field(c, "m_undoListY"), ICollection).Count
+    End Function
+
+    <Fact>
+    Public Sub F5F6F7AndTheToolbarSwitchCharts()
+        Dim f As _frm_BenchViewer = OpenForm(200)
+        Try
+            Key(f, Keys.F6)
+            Assert.Equal(CBenchChart.eChartTypes.ctFPS, Chart(f).chartType)
+            Assert.True(f.tbFPS.Checked)
+            Key(f, Keys.F7)
+            Assert.Equal(CBenchChart.eChartTypes.ctRank, Chart(f).chartType)
+            Assert.False(f.ctxItemStdH.Available)
+            Click(f, "tbTime_Click", f.tbTime)
+            Assert.Equal(CBenchChart.eChartTypes.ctTime, Chart(f).chartType)
+            Assert.True(f.tbTime.Checked AndAlso Not f.tbRank.Checked)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ZoomInOutAndUndo()
+        Dim f As _frm_BenchViewer = OpenForm(2000)
+        Try
+            Dim c As CBenchChart = Chart(f)
+            Dim full As Integer = c.visibleFrameMax - c.visibleFrameMin
+            Key(f, Keys.Add)
+            Key(f, Keys.Add)
+            Dim zoomed As Integer = c.visibleFrameMax - c.visibleFrameMin
+            Assert.True(zoomed < full)
+            Key(f, Keys.Subtract)
+            Assert.True(c.visibleFrameMax - c.visibleFrameMin > zoomed)
+            Key(f, Keys.Control Or Keys.Z)
+            Assert.Equal(zoomed, c.visibleFrameMax - c.visibleFrameMin)
+            Key(f, Keys.Control Or Keys.Z)
+            Key(f, Keys.Control Or Keys.Z)
+            Assert.Equal(full, c.visibleFrameMax - c.visibleFrameMin)
+            Assert.False(f.tbbUndo.Enabled)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ArrowKeysHomeAndEndPanAZoomedChart()
+        Dim f As _frm_BenchViewer = OpenForm(2000)
+        Try
+            Dim c As CBenchChart = Chart(f)
+            Key(f, Keys.Add)
+            Key(f, Keys.Add)
+            Key(f, Keys.Home)
+            Assert.Equal(0, c.visibleFrameMin)
+            Key(f, Keys.Right)
+            Dim right As Integer = c.visibleFrameMin
+            Assert.True(right > 0)
+            Key(f, Keys.PageDown)
+            Assert.True(c.visibleFrameMin > right)
+            Key(f, Keys.Left)
+            Assert.True(c.visibleFrameMin < f.HScrollCht.Maximum)
+            Key(f, Keys.End)
+            Assert.Equal(c.file.count - 1, c.visibleFrameMax)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ScaleBoxesApplyTypedValuesAndEscapeClosesThem()
+        Dim f As _frm_BenchViewer = OpenForm(500)
+        Try
+            Dim c As CBenchChart = Chart(f)
+            Key(f, Keys.H)
+            Assert.True(f.grpHScale.Visible)
+            f.grpHScaleTxt1.Text = "100"
+            Call_(f, "grpHScaleTxt1_KeyPress", f.grpHScaleTxt1, New KeyPressEventArgs("0"c))
+            Click(f, "grpHScaleBtnOK_Click", f.grpHScaleBtnOK)
+            Assert.Equal(100, c.visibleFrameMin)
+            Assert.Equal(100, f.HScrollCht.Value)
+            Assert.False(f.grpHScale.Visible)
+            ' the same value again leaves no undo entry
+            Dim undos As Integer = UndoCount(c)
+            Key(f, Keys.H)
+            f.grpHScaleTxt1.Text = "100"
+            Call_(f, "grpHScaleTxt1_KeyPress", f.grpHScaleTxt1, New KeyPressEventArgs("0"c))
+            Click(f, "grpHScaleBtnOK_Click", f.grpHScaleBtnOK)
+            Assert.Equal(undos, UndoCount(c))
+
+            Key(f, Keys.V)
+            Assert.True(f.grpVScale.Visible AndAlso Not f.grpHScale.Visible)
+            f.grpVScaleTxt2.Text = "20"
+            Call_(f, "grpVScaleTxt2_KeyPress", f.grpVScaleTxt2, New KeyPressEventArgs("0"c))
+            Click(f, "grpVScaleBtnOK_Click", f.grpVScaleBtnOK)
+            Assert.Equal(50.0, c.visibleDiffTimeMax, 3)
+
+            Key(f, Keys.H)
+            Key(f, Keys.Escape)
+            Assert.False(f.grpHScale.Visible)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CtrlCCopiesTheChartImageToTheClipboard()
+        Dim f As _frm_BenchViewer = OpenForm(200)
+        Try
+            Clipboard.Clear()
+            Key(f, Keys.Control Or Keys.C)
+            Assert.True(Clipboard.ContainsImage())
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StatusBarSizeMenuResizesTheChart()
+        Dim f As _frm_BenchViewer = OpenForm(100)
+        Try
+            Click(f, "statusMenuSizer_Click", f.statusMenuSmall)
+            Assert.Equal(New Size(640, 270), f.picTime.Size)
+            Click(f, "statusMenuSizer_Click", f.statusMenuLarge)
+            Assert.Equal(New Size(848, 384), f.picTime.Size)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WindowPositionIsSavedOnCloseAndRestoredAtStart()
+        Dim f As _frm_BenchViewer = NewForm()
+        f.Location = New Point(40, 30)
+        f.Size = New Size(700, 420)
+        f.Close()
+        f = NewForm()
+        Try
+            Assert.Equal(New Point(40, 30), f.Location)
+            Assert.InRange(f.Width, 696, 700)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RecentFoldersJoinTheMenuOpenAgainAndDropWhenGone()
+        Dim log As String = BenchFolderTests.FakeExplorer()
+        Dim f As _frm_BenchViewer = NewForm()
+        Try
+            Dim a As String = IO.Path.Combine(Dir, "recentA"), b As String = IO.Path.Combine(Dir, "recentB")
+            IO.Directory.CreateDirectory(a)
+            IO.Directory.CreateDirectory(b)
+            Call_(f, "xExploreRecent", b)
+            Call_(f, "xExploreRecent", a)
+            Assert.Equal(a, CStr(f.tbbExploreRecent1.Tag))
+            Assert.Equal(b, CStr(f.tbbExploreRecent2.Tag))
+            BenchFolderTests.Opened(log)
+            Threading.Thread.Sleep(500) ' both runs of the file manager have written
+            IO.File.Delete(log)
+            Click(f, "tbbExploreRecent_Click", f.tbbExploreRecent2)
+            Assert.Equal(b, BenchFolderTests.Opened(log))
+            ' opened again, b leads the list
+            Assert.Equal(b, CStr(f.tbbExploreRecent1.Tag))
+            IO.Directory.Delete(a)
+            f.Close()
+            f = NewForm()
+            Assert.Equal(b, CStr(f.tbbExploreRecent1.Tag))
+            Assert.NotEqual(a, CStr(f.tbbExploreRecent2.Tag))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UiTextsComeFromTheLangFolderBesideTheProgram()
+        Dim lang As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(_frm_BenchViewer).Assembly.Location), "Lang")
+        IO.Directory.CreateDirectory(lang)
+        IO.File.WriteAllText(IO.Path.Combine(lang, "language.ini"), "language=zz" & vbLf)
+        IO.File.WriteAllText(IO.Path.Combine(lang, "zz-po.txt"), "msgid ""Set Vertical Scale:""" & vbLf & "msgstr ""Escala vertical:""" & vbLf)
+        Dim f As _frm_BenchViewer = Nothing
+        Try
+            f = NewForm()
+            Assert.Equal("Escala vertical:", f.grpVScale.Text)
+            Assert.Equal("Start Frame:", f.grpHScaleLbl1.Text)
+        Finally
+            If f IsNot Nothing Then f.Close()
+            IO.Directory.Delete(lang, True)
+            modNetText.sT_Init()
+        End Try
+    End Sub
+
+End Class
