@@ -29,4 +29,23 @@ Public Class MouseTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub HoveringADataPointWhenZoomedInShowsItsTooltip()
+        Dim f As _frm_BenchViewer = OpenForm(2000)
+        Try
+            Dim c As CBenchChart = Chart(f)
+            For i As Integer = 1 To 8
+                Key(f, Keys.Add)
+            Next
+            Dim pt As PointF = c.FrameToPoint((c.visibleFrameMin + c.visibleFrameMax) \ 2)
+            For i As Integer = 1 To 10
+                Call_(f, "pic_MouseMove", f.picTime, New MouseEventArgs(MouseButtons.None, 0, CInt(pt.X), CInt(pt.Y), 0))
+            Next
+            Assert.True(DirectCast(Field(f, "m_tip"), ToolTip).Active)
+            Assert.Equal(_frm_BenchViewer.mm.crosshairs, Field(f, "m_mouseMode"))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
 End Class
