@@ -24,6 +24,23 @@ Public Class BenchFileTests
 
 End Class
 
+Public Class DropTests
+
+    <Fact>
+    Public Sub AFileDroppedOnTheWindowOpens()
+        Dim f As _frm_BenchViewer = NewForm()
+        Try
+            Dim data As New DataObject(DataFormats.FileDrop, New String() {WriteBench("dropped frametimes.csv", Steady(100))})
+            Call_(f, "frm_DragDrop", f, New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+            Assert.Equal("dropped - Frafs Bench Viewer", f.Text)
+            Assert.True(Chart(f).initialized)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+End Class
+
 Public Class RefusedFileTests
 
     Private m_errors As New List(Of String)

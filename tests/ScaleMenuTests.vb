@@ -92,4 +92,30 @@ Public Class BenchFolderTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheBenchmarkFolderOpensAtStartWhenThePreferenceSaysSo()
+        Dim log As String = FakeExplorer()
+        Dim bench As String = IO.Path.Combine(Dir, "benchmarks")
+        IO.Directory.CreateDirectory(bench)
+        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Fraps3", "Benchmark Directory", bench)
+        Dim prefs As New CPrefs
+        prefs.RegLoad("", "")
+        prefs.AutoOpenFolder = True
+        prefs.RegSave("", "")
+        ' started with no file argument (the test host's own arguments left out)
+        GetType(Microsoft.VisualBasic.ApplicationServices.ConsoleApplicationBase).GetProperty("InternalCommandLine", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(
+            FrafsBenchViewer.My.MyProject.Application, New ObjectModel.ReadOnlyCollection(Of String)(New String() {}))
+        Dim f As _frm_BenchViewer = NewForm()
+        Try
+            Dim sw As Stopwatch = Stopwatch.StartNew()
+            While sw.ElapsedMilliseconds < 1500
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.Equal(bench, Opened(log))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
 End Class
