@@ -105,12 +105,38 @@ Public Class ViewerJobTests
     End Sub
 
     <Fact>
-    Public Sub CtrlCCopiesTheChartImageToTheClipboard()
+    Public Sub CopiesTheChartToTheClipboardAndSavesItAsPng()
         Dim f As _frm_BenchViewer = OpenForm(200)
         Try
             Clipboard.Clear()
             Key(f, Keys.Control Or Keys.C)
             Assert.True(Clipboard.ContainsImage())
+
+            Dim png As String = IO.Path.Combine(Dir, "chart.png")
+            IO.File.Delete(png)
+            ' answer the save dialog once it is up: type the name and press Save
+            Dim t As New Timer With {.Interval = 300}
+            AddHandler t.Tick, Sub(s, e)
+                                   Dim dlg As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.GetType().Name = "DialogForm")
+                                   If dlg Is Nothing Then Return
+                                   t.Stop()
+                                   Dim all As New List(Of Control)
+                                   Dim walk As Action(Of Control) = Sub(p)
+                                                                        For Each ch As Control In p.Controls
+                                                                            all.Add(ch)
+                                                                            walk(ch)
+                                                                        Next
+                                                                    End Sub
+                                   walk(dlg)
+                                   all.OfType(Of ComboBox)().First(Function(x) x.Text = "form-Time.png").Text = png
+                                   all.OfType(Of Button)().First(Function(x) x.Text = "Save").PerformClick()
+                               End Sub
+            t.Start()
+            Key(f, Keys.S)
+            t.Dispose()
+            Using img As Image = Image.FromFile(png)
+                Assert.Equal(f.picTime.Width - f.picTime.Width Mod 4, img.Width)
+            End Using
         Finally
             f.Close()
         End Try
