@@ -73,13 +73,19 @@ Public Class BenchFolderTests
         Return ""
     End Function
 
-    <Fact>
-    Public Sub BAndTheMenuOpenTheCaptureToolsBenchmarkFolder()
-        Dim log As String = FakeExplorer()
+    ''' <summary>A benchmark folder named by the capture tool's registry value, none chosen by hand.</summary>
+    Private Shared Function CaptureToolFolder() As String
         Dim bench As String = IO.Path.Combine(Dir, "benchmarks")
         IO.Directory.CreateDirectory(bench)
         SaveSetting("Frafs Bench Viewer", "\", "benchmarkfolder", "")
         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Fraps3", "Benchmark Directory", bench)
+        Return bench
+    End Function
+
+    <Fact>
+    Public Sub BAndTheMenuOpenTheCaptureToolsBenchmarkFolder()
+        Dim log As String = FakeExplorer()
+        Dim bench As String = CaptureToolFolder()
         Dim f As _frm_BenchViewer = NewForm()
         Try
             Key(f, Keys.B)
@@ -95,9 +101,7 @@ Public Class BenchFolderTests
     <Fact>
     Public Sub TheBenchmarkFolderOpensAtStartWhenThePreferenceSaysSo()
         Dim log As String = FakeExplorer()
-        Dim bench As String = IO.Path.Combine(Dir, "benchmarks")
-        IO.Directory.CreateDirectory(bench)
-        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Fraps3", "Benchmark Directory", bench)
+        Dim bench As String = CaptureToolFolder()
         Dim prefs As New CPrefs
         prefs.RegLoad("", "")
         prefs.AutoOpenFolder = True
