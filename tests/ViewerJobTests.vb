@@ -36,10 +36,30 @@ Public Class ViewerJobTests
             Assert.True(c.visibleFrameMax - c.visibleFrameMin > zoomed)
             Key(f, Keys.Control Or Keys.Z)
             Assert.Equal(zoomed, c.visibleFrameMax - c.visibleFrameMin)
+            ' the statistics follow the restored window
+            Dim stat As CBenchStats = DirectCast(Field(c, "m_stat"), CBenchStats)
+            Assert.Equal(c.visibleFrameMin, stat.iFrMin)
+            Assert.Equal(c.visibleFrameMax, stat.iFrMax)
             Key(f, Keys.Control Or Keys.Z)
             Key(f, Keys.Control Or Keys.Z)
             Assert.Equal(full, c.visibleFrameMax - c.visibleFrameMin)
             Assert.False(f.tbbUndo.Enabled)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnotherFileStartsWithNothingToUndo()
+        Dim f As _frm_BenchViewer = OpenForm(3000)
+        Try
+            Key(f, Keys.Add)
+            Key(f, Keys.End)
+            Key(f, Keys.Add)
+            Call_(f, "xFileOpen", WriteBench("other frametimes.csv", Steady(400)))
+            Assert.False(Chart(f).canUndo)
+            Key(f, Keys.Control Or Keys.Z)
+            Assert.Equal(398, Chart(f).visibleFrameMax)
         Finally
             f.Close()
         End Try

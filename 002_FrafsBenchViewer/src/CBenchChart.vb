@@ -920,6 +920,9 @@ Public Class CBenchChart
   ''' </summary>
   Public Sub InitFromFile(ByVal file As CBenchFile)
     Reset()
+    ' A newly opened file starts with nothing to undo.
+    m_undoListX.Clear()
+    m_undoListY.Clear()
 
     m_file = file
     m_count = m_file.count
@@ -1483,6 +1486,7 @@ Public Class CBenchChart
         m_dat = m_undoListY.First.Value
         m_undoListY.RemoveFirst()
       End If
+      xGetStats()
 
     End If
 
