@@ -66,6 +66,26 @@ Public Class ViewerJobTests
     End Sub
 
     <Fact>
+    Public Sub TheFpsChartFollowsTheTimeChartsWindow()
+        Dim f As _frm_BenchViewer = OpenForm(3000)
+        Try
+            Dim fps As CBenchChart = DirectCast(Field(f, "m_chts"), CBenchChart())(1)
+            Key(f, Keys.Add)
+            Key(f, Keys.Subtract)
+            Assert.Equal(0, fps.visibleFrameMin)
+            Assert.Equal(fps.file.count - 1, fps.visibleFrameMax)
+            Key(f, Keys.H)
+            f.grpHScaleTxt1.Text = "500"
+            Call_(f, "grpHScaleTxt1_KeyPress", f.grpHScaleTxt1, New KeyPressEventArgs("0"c))
+            Click(f, "grpHScaleBtnOK_Click", f.grpHScaleBtnOK)
+            Assert.Equal(500, fps.visibleFrameMin)
+            Assert.Equal(Chart(f).visibleFrameMax, fps.visibleFrameMax)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ArrowKeysHomeAndEndPanAZoomedChart()
         Dim f As _frm_BenchViewer = OpenForm(2000)
         Try

@@ -1208,9 +1208,9 @@ Public Class CBenchChart
       step1 = MAX_ZOOM_X
 
     ElseIf step1 < 1.0F Then
-      m_dat.iFrMax = m_file.count - 1
-      m_dat.iFrMin = 0
-      xGetStats()
+      ' The whole file, on the sisters too.
+      trimXMax = 1.0F
+      trimXMin = 0.0F
       Return 1.0!
 
     End If

@@ -319,7 +319,7 @@ Partial Friend Class _frm_BenchViewer
         End With
         Dim chart As CBenchChart = m_chts(m_pCht)
         chart.AddUndo(True)
-        chart.visibleFrameMax = m_file.FrameFromTime(m_file.frameTime(chart.visibleFrameMin) + duration)
+        chart.trimXMax = m_file.FrameFromTime(m_file.frameTime(chart.visibleFrameMin) + duration) / (m_file.count - 1)
         HScrollCht.LargeChange = chart.visibleFrameMax - chart.visibleFrameMin
         HScrollCht.Value = chart.visibleFrameMin
         xRefreshPicturebox(chart.pictureBoxCtl)

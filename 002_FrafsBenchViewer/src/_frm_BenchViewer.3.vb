@@ -166,7 +166,7 @@ Partial Class _frm_BenchViewer
                     ' The undo entry is pushed before the change and popped again if the value
                     ' ends up unchanged. This keeps no-op edits out of the undo history.
                     chart.AddUndo(True)
-                    chart.visibleFrameMin = SafeInt(.grpHScaleTxt1.Text, chart.visibleFrameMin)
+                    chart.trimXMin = SafeInt(.grpHScaleTxt1.Text, chart.visibleFrameMin) / (m_file.count - 1)
                     If chart.visibleFrameMin = min Then
                         chart.Undo()
                     Else
@@ -175,7 +175,7 @@ Partial Class _frm_BenchViewer
                 ElseIf .m_lastTextbox Is .grpHScaleTxt2 Then
                     Dim max As Integer = chart.visibleFrameMax
                     chart.AddUndo(True)
-                    chart.visibleFrameMax = SafeInt(.grpHScaleTxt2.Text, chart.visibleFrameMax)
+                    chart.trimXMax = SafeInt(.grpHScaleTxt2.Text, chart.visibleFrameMax) / (m_file.count - 1)
                     If chart.visibleFrameMax = max Then
                         chart.Undo()
                     Else
@@ -194,7 +194,7 @@ Partial Class _frm_BenchViewer
                         Return
                     End If
                     chart.AddUndo(True)
-                    chart.visibleFrameMin = m_file.FrameFromTime(newtime, -1, -1)
+                    chart.trimXMin = m_file.FrameFromTime(newtime, -1, -1) / (m_file.count - 1)
                     If chart.visibleFrameMin = min Then
                         chart.Undo()
                     Else

@@ -398,7 +398,7 @@ Partial Friend Class _frm_BenchViewer
                 cht.AddUndo(True)
                 ' Moving from frame 500 to frame 510 lowers the visible minimum by 10 frames. The
                 ' chart may clamp the result, and the next line checks for that.
-                cht.visibleFrameMin = offs1 + f1 - f2
+                cht.trimXMin = (offs1 + f1 - f2) / (cht.file.count - 1)
                 ' An undo entry is pushed before every attempt, so an attempt that leaves the
                 ' value unchanged must be undone here. Otherwise empty steps would build up in the
                 ' undo list.
@@ -415,7 +415,7 @@ Partial Friend Class _frm_BenchViewer
                 Dim offs2 As Integer = cht.visibleFrameMax
                 '-save for undo
                 cht.AddUndo(True)
-                cht.visibleFrameMax = offs2 + f1 - f2
+                cht.trimXMax = (offs2 + f1 - f2) / (cht.file.count - 1)
                 If cht.visibleFrameMax = offs2 Then
                     'it didn't change; don't add an undo event
                     cht.Undo()
