@@ -30,6 +30,25 @@ Public Class MouseTests
     End Sub
 
     <Fact>
+    Public Sub ReleasingADragPansNoFurtherThanTheLastMove()
+        Dim f As _frm_BenchViewer = OpenForm(3000)
+        Try
+            Key(f, Keys.Add)
+            Dim main As RectangleF = DirectCast(Field(f, "m_rects"), RectangleF())(_frm_BenchViewer.er.main)
+            Dim x As Single = main.X + main.Width / 2, y As Single = main.Y + main.Height / 2
+            Mouse(f, "pic_MouseDown", x, y)
+            Mouse(f, "pic_MouseMove", x, y)
+            Mouse(f, "pic_MouseMove", x - 50, y)
+            Dim moved As Integer = Chart(f).visibleFrameMin
+            Assert.NotEqual(0, moved)
+            Mouse(f, "pic_MouseUp", x - 50, y)
+            Assert.Equal(moved, Chart(f).visibleFrameMin)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub HoveringADataPointWhenZoomedInShowsItsTooltip()
         Dim f As _frm_BenchViewer = OpenForm(2000)
         Try

@@ -66,6 +66,12 @@ Friend Module TestUtil
         Call_(f, "frm_KeyDown", f, New KeyEventArgs(k))
     End Sub
 
+    ''' <summary>A key typed on ctl as Mono hands it on: PreProcessControlMessage, then the window procedure.</summary>
+    Friend Sub TypeKey(ByVal ctl As Control, ByVal k As Keys)
+        Dim m As Message = Message.Create(ctl.Handle, &H100, New IntPtr(CInt(k)), IntPtr.Zero)
+        If ctl.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then Call_(ctl, "WndProc", m)
+    End Sub
+
     Friend Sub Click(ByVal f As _frm_BenchViewer, ByVal handler As String, ByVal sender As Object)
         Call_(f, handler, sender, EventArgs.Empty)
     End Sub

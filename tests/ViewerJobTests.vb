@@ -86,23 +86,32 @@ Public Class ViewerJobTests
     End Sub
 
     <Fact>
-    Public Sub ArrowKeysHomeAndEndPanAZoomedChart()
+    Public Sub TypedArrowKeysPageKeysHomeAndEndPanAZoomedChart()
         Dim f As _frm_BenchViewer = OpenForm(2000)
         Try
             Dim c As CBenchChart = Chart(f)
-            Key(f, Keys.Add)
-            Key(f, Keys.Add)
+            For i As Integer = 1 To 4
+                Key(f, Keys.Add)
+            Next
             Key(f, Keys.Home)
             Assert.Equal(0, c.visibleFrameMin)
-            Key(f, Keys.Right)
+            TypeKey(f.btnEnter, Keys.Right)
             Dim right As Integer = c.visibleFrameMin
             Assert.True(right > 0)
             Key(f, Keys.PageDown)
             Assert.True(c.visibleFrameMin > right)
-            Key(f, Keys.Left)
-            Assert.True(c.visibleFrameMin < f.HScrollCht.Maximum)
             Key(f, Keys.End)
             Assert.Equal(c.file.count - 1, c.visibleFrameMax)
+            Dim atEnd As Integer = c.visibleFrameMin
+            Key(f, Keys.PageUp)
+            Assert.True(c.visibleFrameMin < atEnd)
+            Dim back As Integer = c.visibleFrameMin
+            TypeKey(f.btnEnter, Keys.Left)
+            Assert.True(c.visibleFrameMin < back)
+            ' with the scroll bar focused, one key is one zoom step
+            Dim undos As Integer = UndoCount(c)
+            TypeKey(f.HScrollCht, Keys.Add)
+            Assert.Equal(undos + 1, UndoCount(c))
         Finally
             f.Close()
         End Try

@@ -3,7 +3,13 @@ Option Compare Text
 Partial Class _frm_BenchViewer
     Inherits System.Windows.Forms.Form
 
-    Private Sub frm_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles HScrollCht.KeyDown, Me.KeyDown
+    ' Left and Right on the focused control are input keys, so they reach frm_KeyDown through
+    ' KeyPreview instead of moving the focus (Mono).
+    Private Sub ctl_PreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs) Handles btnEnter.PreviewKeyDown, HScrollCht.PreviewKeyDown
+        If e.KeyCode = Keys.Left OrElse e.KeyCode = Keys.Right Then e.IsInputKey = True
+    End Sub
+
+    Private Sub frm_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
         If m_closing Then Return
 
         With e
@@ -46,6 +52,7 @@ Partial Class _frm_BenchViewer
                     ' SetTranslateX takes a delta from the current first visible frame, not an
                     ' absolute frame.
                     .SetTranslateX(HScrollCht.Value - .visibleFrameMin, False)
+                    HScrollCht.Value = .visibleFrameMin
                     xRefreshPicturebox(.pictureBoxCtl)
                 End With
                 .SuppressKeyPress = True
@@ -516,6 +523,8 @@ Partial Class _frm_BenchViewer
         Dim chart As CBenchChart = m_chts(m_pCht)
         With chart
             If Not .initialized Then Exit Sub
+            ' The release point enters the buffer first, so the last move is not applied again.
+            m_bufMouse.AppendOver(New CFrRingbuf_MouseEvents.TMouseEvents(e.X, e.Y, m_stopwatch.ElapsedMilliseconds, m_InMouseDownX Or m_InMouseDownY))
             Dim doRefresh As Boolean = False
             If m_InMouseDownX Then
                 xMouseDownProcX(chart, e.X, doRefresh)
@@ -537,7 +546,7 @@ Partial Class _frm_BenchViewer
         End With
     End Sub
 
-    Private Sub pic_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs) Handles HScrollCht.MouseWheel, Me.MouseWheel
+    Private Sub pic_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseWheel
         If m_closing Then Return
 
         With m_chts(m_pCht)

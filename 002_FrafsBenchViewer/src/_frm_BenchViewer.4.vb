@@ -551,6 +551,7 @@ Partial Friend Class _frm_BenchViewer
 
         'update the chart
         c.SetTranslateX(HScrollCht.Value - c.visibleFrameMin, False)
+        HScrollCht.Value = c.visibleFrameMin
         xRefreshPicturebox(c.pictureBoxCtl)
     End Sub
     Private Sub xRefreshPicturebox(ByRef pic As PictureBox)
