@@ -22,6 +22,22 @@ Public Class BenchFileTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ARefusedFileIsToldInAStatusBarThatCanBeRead()
+        Dim f As _frm_BenchViewer = NewForm()
+        Try
+            Call_(f, "xFileOpen", WriteBench("few frametimes.csv", Steady(20)))
+            Assert.Contains("few", f.statusLabel1.Text)
+            Using bm As New Bitmap(f.StatusStrip1.Width, f.StatusStrip1.Height)
+                f.StatusStrip1.DrawToBitmap(bm, New Rectangle(Point.Empty, bm.Size))
+                ' drawn in its panel's colour: left transparent, Mono shows it black
+                Assert.Equal(f.StatusStrip1.Parent.BackColor.ToArgb(), bm.GetPixel(bm.Width \ 2, 1).ToArgb())
+            End Using
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
 End Class
 
 Public Class DropTests

@@ -136,7 +136,7 @@ Partial Class _frm_BenchViewer
         'StatusStrip1
         '
         Me.StatusStrip1.AutoSize = False
-        Me.StatusStrip1.BackColor = System.Drawing.Color.Transparent
+        Me.StatusStrip1.BackColor = System.Drawing.SystemColors.Control
         Me.StatusStrip1.Dock = System.Windows.Forms.DockStyle.None
         Me.StatusStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.statusLabel1, Me.statusProgressBar1, Me.statusButtonSize})
         Me.StatusStrip1.Location = New System.Drawing.Point(0, 0)
