@@ -96,6 +96,42 @@ Public Class RulesTests
         Assert.Equal("1:30.25", FormatTimeInterval2(90250, 2))
         Assert.Equal("5.5 (sec)", FormatTimeInterval2(5500, 1, False, True))
         Assert.Equal("20:31:44.12", FormatTimeInterval2((20 * 3600 + 31 * 60 + 44) * 1000.0 + 120, 2, True, True))
+        ' the fraction is cut, not rounded into the next second
+        Assert.Equal("00:00:12.9", FormatTimeInterval2(12999.678, 1, True))
+        ' the timespan keeps the second that its rounded fraction makes
+        Assert.StartsWith("25.0 s", FormatTimeInterval(24983, 8, 1, True))
+        Assert.StartsWith("1.0 s", FormatTimeInterval(970, 8, 1, True))
+    End Sub
+
+    <Fact>
+    Public Sub ReferenceLinesAreLabelledWithTheirOwnValues()
+        Dim file As New CBenchFile
+        file.InitFromFile(WriteBench("ref.csv", Steady(200)), True, 1, False, False, False, 0, 1.0)
+        Dim ft As New Font("Small Fonts", 6.75!)
+        Dim cap As Size = TextRenderer.MeasureText("33.3 ms", ft)
+        For Each t In {CBenchChart.eChartTypes.ctTime, CBenchChart.eChartTypes.ctFPS}
+            Dim pic As New PictureBox With {.Size = New Size(400, 200)}
+            Dim c As New CBenchChart(t, pic, "")
+            c.InitFromFile(file)
+            c.statsRefFps1 = 45
+            c.statsRefFps2 = 0
+            Dim drawn As New Bitmap(400, 200), wanted As New Bitmap(400, 200)
+            Using g As Graphics = Graphics.FromImage(drawn)
+                c.DrawScaleY(g)
+            End Using
+            ' the label sits at the right end of the line drawn for 45 fps (22.2 ms)
+            Dim timeChart As Boolean = t = CBenchChart.eChartTypes.ctTime
+            Dim top As Single = If(timeChart, CSng(c.visibleDiffTimeMax), c.visibleFPSMax)
+            Dim lx As Single = (200 - 24) * CSng(If(timeChart, 1000 / 45.0F, 45.0F) / top)
+            Using g As Graphics = Graphics.FromImage(wanted), b As New SolidBrush(New CColorScheme().colorTextMain)
+                g.DrawString(If(timeChart, "22.2 ms", "45 fps"), ft, b, CSng(400 - cap.Width - 2), (200 - 16) - CInt(lx) - 0.5F * cap.Height)
+            End Using
+            For x As Integer = 400 - cap.Width - 2 To 399
+                For y As Integer = 0 To 199
+                    Assert.Equal(wanted.GetPixel(x, y), drawn.GetPixel(x, y))
+                Next
+            Next
+        Next
     End Sub
 
     <Fact>

@@ -52,8 +52,6 @@ Public Class CBenchChart
   Private m_scheme As New CColorScheme
 
   Private Structure TStrings
-    Dim ms33 As String
-    Dim ms67 As String
     Dim avg As String
     Dim xms As String
     Dim xfps As String
@@ -85,8 +83,6 @@ Public Class CBenchChart
     MyBase.New()
 
     Reset()
-    m_strs.ms33 = sT_("33.3 ms")
-    m_strs.ms67 = sT_("16.7 ms")
     m_strs.avg = sT_("Avg.")
     m_strs.xms = sT_(" ms")
     m_strs.xfps = sT_(" fps")
@@ -635,7 +631,7 @@ Public Class CBenchChart
           ' height.
           If tHeight < plotHeightMax AndAlso tHeight > lineHeight Then
             g.DrawLine(pb, plotStartX, plotHeight - CInt(Lx), plotStartX + plotWidth, tHeight)
-            g.DrawString(m_strs.ms33, ft, tb, CSng(m_pic.Width - capSz.Width - 2), tHeight - lineHeight)
+            g.DrawString(DiffTimeFmt(Fps2Time(m_statsRefFps1)) & m_strs.xms, ft, tb, CSng(m_pic.Width - capSz.Width - 2), tHeight - lineHeight)
           End If
         End If
 
@@ -645,7 +641,7 @@ Public Class CBenchChart
 
           If tHeight < plotHeightMax AndAlso tHeight > lineHeight Then
             g.DrawLine(pb, plotStartX, plotHeight - CInt(Lx), plotStartX + plotWidth, tHeight)
-            g.DrawString(m_strs.ms67, ft, tb, CSng(m_pic.Width - capSz.Width - 2), tHeight - lineHeight)
+            g.DrawString(DiffTimeFmt(Fps2Time(m_statsRefFps2)) & m_strs.xms, ft, tb, CSng(m_pic.Width - capSz.Width - 2), tHeight - lineHeight)
           End If
         End If
 
@@ -702,7 +698,7 @@ Public Class CBenchChart
 
           If tHeight < plotHeightMax AndAlso tHeight > lineHeight Then
             g.DrawLine(pb, plotStartX, plotHeight - CInt(Lx), plotStartX + plotWidth, tHeight)
-            g.DrawString("30" & m_strs.xfps, ft, tb, CSng(m_pic.Width - capSz.Width - 2), tHeight - lineHeight)
+            g.DrawString(FpsFmt(m_statsRefFps1) & m_strs.xfps, ft, tb, CSng(m_pic.Width - capSz.Width - 2), tHeight - lineHeight)
           End If
         End If
 
@@ -712,7 +708,7 @@ Public Class CBenchChart
 
           If tHeight < plotHeightMax AndAlso tHeight > lineHeight Then
             g.DrawLine(pb, plotStartX, plotHeight - CInt(Lx), plotStartX + plotWidth, tHeight)
-            g.DrawString("60" & m_strs.xfps, ft, tb, CSng(m_pic.Width - capSz.Width - 2), tHeight - lineHeight)
+            g.DrawString(FpsFmt(m_statsRefFps2) & m_strs.xfps, ft, tb, CSng(m_pic.Width - capSz.Width - 2), tHeight - lineHeight)
           End If
         End If
 

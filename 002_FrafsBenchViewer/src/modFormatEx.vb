@@ -256,7 +256,8 @@ fxEng_exit:
         Dim seconds As String = IIf(shortSuffixes, sT_(" s %z// second"), sT_(" sec "))
         Dim Date0 As DateTime
         Dim sb As New Text.StringBuilder(64)
-        Dim ts As TimeSpan = TimeSpan.FromMilliseconds(timeMillis)
+        ' Rounded to the decimals wanted before it is split, so 970 ms gives "1.0", not "0.0".
+        Dim ts As TimeSpan = TimeSpan.FromMilliseconds(Round(timeMillis / m_div(decimals), MidpointRounding.AwayFromZero) * m_div(decimals))
         Dim precision_remaining As Integer = outputPrecision
 
         ' TimeSpan.Hours excludes whole days, so any days part is never shown.
@@ -290,6 +291,8 @@ fxEng_exit:
 
         ' timeMillis is truncated to whole milliseconds before the fractional seconds are taken.
         Dim timeInSec As Double = Int(timeMillis) / 1000
+        ' hh:mm:ss too, so 12999.678 gives 12.9 and not 13.9.
+        timeMillis = Int(timeMillis)
         decimals = Min(3, Max(0, decimals))
         Dim fracSeconds As Double = timeInSec - Int(timeInSec)
         Dim sb As New Text.StringBuilder(32)
