@@ -6,8 +6,12 @@ Public Class ViewerJobTests
 
     <Fact>
     Public Sub F5F6F7AndTheToolbarSwitchCharts()
-        Dim f As _frm_BenchViewer = OpenForm(200)
+        Dim f As _frm_BenchViewer = NewForm()
         Try
+            ' F6 before a file is open leaves the chart buttons to the first load
+            Key(f, Keys.F6)
+            Call_(f, "xFileOpen", WriteBench("form frametimes.csv", Steady(200)))
+            Assert.True(f.tbTime.Enabled AndAlso f.tbFPS.Enabled AndAlso f.tbRank.Enabled)
             Key(f, Keys.F6)
             Assert.Equal(CBenchChart.eChartTypes.ctFPS, Chart(f).chartType)
             Assert.True(f.tbFPS.Checked)

@@ -45,7 +45,8 @@ Partial Friend Class _frm_BenchViewer
     ' @FN@ xSelectChart (ByVal Index As Integer)
     Private Sub xSelectChart(ByVal Index As Int32)
 
-        If m_closing Then return
+        ' Before a file is open there is no chart to choose, and the chart buttons stay unchecked.
+        If m_closing OrElse Not m_file.initialized Then return
 
         Const FN As String = "xSelectChart"
 
