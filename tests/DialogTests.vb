@@ -66,6 +66,24 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub TheNotePageIsOnTopWhenTheDialogComesBackOnIt()
+        Dim f As _frm_BenchViewer = OpenForm(100)
+        Try
+            RunOptions(f, 0, Sub(d) d.btnCancel.PerformClick())
+            Dim noteShown, prefsShown As Boolean
+            RunOptions(f, 1, Sub(d)
+                                 noteShown = d.tabNote.Visible
+                                 prefsShown = d.tabPrefs.Visible
+                                 d.btnCancel.PerformClick()
+                             End Sub)
+            Assert.True(noteShown)
+            Assert.False(prefsShown)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AboutBoxShowsTheProductInTheSchemeColour()
         Dim f As _frm_BenchViewer = NewForm()
         Try

@@ -10,6 +10,7 @@ Partial Friend Class frmPlotOptions
 
     Private m_prefs As New CPrefs
     Private m_preview As CSimpleChart
+    Private m_initialTab As Integer
 
     Public Sub New()
 
@@ -72,8 +73,14 @@ Partial Friend Class frmPlotOptions
             chkShowFileNote.Checked = .ShowFileNote
             txtFileNote.Text = .FileNote
         End With
-        tabOptions.SelectedIndex = InitialTab
+        m_initialTab = InitialTab
         xUpdatePreview()
+    End Sub
+
+    ' The tab is chosen once the dialog is visible: chosen while it is hidden, Mono leaves the
+    ' page of the earlier showing on top.
+    Private Sub frm_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
+        If Visible Then tabOptions.SelectedIndex = m_initialTab
     End Sub
 
     ''' <summary>
