@@ -12,6 +12,14 @@ Public Class ViewerJobTests
             Key(f, Keys.F6)
             Call_(f, "xFileOpen", WriteBench("form frametimes.csv", Steady(200)))
             Assert.True(f.tbTime.Enabled AndAlso f.tbFPS.Enabled AndAlso f.tbRank.Enabled)
+            ' each chart button shows its word: some pixel inside it has the text colour
+            Using bm As New Bitmap(f.ToolStrip1.Width, f.ToolStrip1.Height)
+                f.ToolStrip1.DrawToBitmap(bm, New Rectangle(Point.Empty, bm.Size))
+                For Each b As ToolStripButton In {f.tbTime, f.tbFPS, f.tbRank}
+                    Dim r As Rectangle = b.Bounds
+                    Assert.True(Enumerable.Range(r.Left, r.Width).Any(Function(x) Enumerable.Range(r.Top, r.Height).Any(Function(y) bm.GetPixel(x, y).ToArgb() = b.ForeColor.ToArgb())), b.Name)
+                Next
+            End Using
             Key(f, Keys.F6)
             Assert.Equal(CBenchChart.eChartTypes.ctFPS, Chart(f).chartType)
             Assert.True(f.tbFPS.Checked)

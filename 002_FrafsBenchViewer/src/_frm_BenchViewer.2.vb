@@ -152,12 +152,11 @@ Partial Friend Class _frm_BenchViewer
             .grpHScaleLbl2.Text = sT_("Stop Frame:")
             .grpHScaleLbl3.Text = sT_("Start Time:")
             .grpHScaleLbl4.Text = sT_("Stop Time:")
-            ' The spaces widen each toolbar button beyond its translated text.
-            .tbTime.Text = "        " + sT_("Time") + "        "            ' Time
+            .tbTime.Text = sT_("Time")                                      ' Time
             .tbTime.ToolTipText = sT_("Show frame render times [F5]")      ' Show frame render times [F5]
-            .tbFPS.Text = "        " + sT_("FPS") + "        "              ' FPS
+            .tbFPS.Text = sT_("FPS")                                        ' FPS
             .tbFPS.ToolTipText = sT_("Show virtual frames per second [F6]") ' Show virtual frames per second [F6]
-            .tbRank.Text = "        " + sT_("Rank") + "        "            ' Rank
+            .tbRank.Text = sT_("Rank")                                      ' Rank
             .tbRank.ToolTipText = sT_("Show frames sorted from fastest to slowest [F7]") ' Show frames sorted from fastest to slowest [F7]
             .tbbExploreBench2.ToolTipText = sT_("Open the Fraps benchmark folder [B]") ' Open the Fraps benchmark folder [B]
             .tbbExploreItem1.Text = sT_("Open Fraps benchmark folder...")  ' Open Fraps benchmark folder...
