@@ -140,6 +140,11 @@ Public Class RulesTests
         p.scheme.Scheme = CColorScheme.eColorSchemes.esGreen
         p.scheme.colorHatch = Color.FromArgb(255, 1, 2, 3)
         p.ReferenceFps1 = 45
+        p.ReferenceFps2 = 47.5
+        p.XCustomTime = TimeSpan.FromMilliseconds(1500)
+        p.ParseStartEvent = 20
+        p.ParseStartEventEnable = True
+        p.ShowFileNote = True
         p.ParseTimeScale = 0.5
         p.ShowFileName = False
         p.FileNote = "note"
@@ -149,6 +154,11 @@ Public Class RulesTests
         Assert.Equal(CColorScheme.eColorSchemes.esGreen, q.scheme.Scheme)
         Assert.Equal(Color.FromArgb(255, 1, 2, 3).ToArgb(), q.scheme.colorHatch.ToArgb())
         Assert.Equal(45.0F, q.ReferenceFps1)
+        Assert.Equal(47.5F, q.ReferenceFps2)
+        Assert.Equal(1500.0, q.XCustomTime.TotalMilliseconds)
+        Assert.Equal(20, q.ParseStartEvent)
+        Assert.True(q.ParseStartEventEnable)
+        Assert.True(q.ShowFileNote)
         Assert.Equal(0.5, q.ParseTimeScale)
         Assert.False(q.ShowFileName)
         Assert.Equal("note", q.FileNote)

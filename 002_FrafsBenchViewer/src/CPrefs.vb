@@ -48,7 +48,7 @@ Class CPrefs
             .scheme.RegLoad(sTitle, "Colors")
 
             .XFrames = RegLoadBoolean(sTitle, sSection, "XFrames", True)
-            .XCustomTime = TimeSpan.FromMilliseconds(0)
+            .XCustomTime = TimeSpan.FromMilliseconds(CType(GetSetting(sTitle, sSection, "XCustomTime", "0"), Double))
             .XCustomTimeEnable = RegLoadBoolean(sTitle, sSection, "XCustomTimeEnable", False)
             .ParseHeaderRow = RegLoadBoolean(sTitle, sSection, "ParseHeaderRow", True)
             .ParseIgnoreErrors = RegLoadBoolean(sTitle, sSection, "ParseIgnoreErrors", True)
@@ -56,12 +56,14 @@ Class CPrefs
             ' that fails to convert leaves the field unchanged under On Error Resume Next.
             .ParseTimeColumn = CType(GetSetting(sTitle, sSection, "ParseTimeColumn", "1"), Integer)
             .ParseTimeScale = CType(GetSetting(sTitle, sSection, "ParseTimeScale", "1.0"), Double)
+            .ParseStartEvent = CType(GetSetting(sTitle, sSection, "ParseStartEvent", "0"), Integer)
+            .ParseStartEventEnable = RegLoadBoolean(sTitle, sSection, "ParseStartEventEnable", False)
             .ShowFileName = RegLoadBoolean(sTitle, sSection, "ShowFileName", True)
-            .ShowFileNote = False
+            .ShowFileNote = RegLoadBoolean(sTitle, sSection, "ShowFileNote", False)
             .ShowFileStats = RegLoadBoolean(sTitle, sSection, "ShowFileStats", True)
             .LimitFileStats = RegLoadBoolean(sTitle, sSection, "LimitFileStats", True)
-            .ReferenceFps1 = CType(GetSetting(sTitle, sSection, "ReferenceFps1", "30"), Integer)
-            .ReferenceFps2 = CType(GetSetting(sTitle, sSection, "ReferenceFps2", "60"), Integer)
+            .ReferenceFps1 = CType(GetSetting(sTitle, sSection, "ReferenceFps1", "30"), Single)
+            .ReferenceFps2 = CType(GetSetting(sTitle, sSection, "ReferenceFps2", "60"), Single)
             .FileNote = (GetSetting(sTitle, sSection, "FileNote", ""))
         End With
         Err.Clear()
