@@ -16,14 +16,23 @@ Public Class DialogTests
     Public Sub PreferencesOkAppliesAndCancelDropsTheChanges()
         Dim f As _frm_BenchViewer = OpenForm(100)
         Try
+            ' frames all of one length: the preview still draws its dots
+            Call_(f, "xFileOpen", WriteBench("even frametimes.csv", Enumerable.Range(0, 100).Select(Function(i) i * 10.0)))
             Dim prefs As CPrefs = DirectCast(Field(f, "m_prefs"), CPrefs)
             prefs.ShowFileStats = True
             prefs.scheme.Scheme = CColorScheme.eColorSchemes.esTan
+            Dim dots As Boolean
             RunOptions(f, 0, Sub(d)
                                  d.cboScheme.SelectedIndex = CInt(CColorScheme.eColorSchemes.esGreen)
+                                 Using bm As New Bitmap(d.picPreview.Width, d.picPreview.Height)
+                                     d.picPreview.DrawToBitmap(bm, New Rectangle(Point.Empty, bm.Size))
+                                     Dim data As Integer = New CColorScheme With {.Scheme = CColorScheme.eColorSchemes.esGreen}.colorData.ToArgb()
+                                     dots = Enumerable.Range(0, bm.Width).Any(Function(x) Enumerable.Range(0, bm.Height).Any(Function(y) bm.GetPixel(x, y).ToArgb() = data))
+                                 End Using
                                  d.chkShowFileStats.Checked = False
                                  d.btnCancel.PerformClick()
                              End Sub)
+            Assert.True(dots)
             Assert.Equal(CColorScheme.eColorSchemes.esTan, prefs.scheme.Scheme)
             Assert.True(prefs.ShowFileStats)
 

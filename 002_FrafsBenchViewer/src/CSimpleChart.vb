@@ -147,6 +147,8 @@ Friend Class CSimpleChart
 				index += 1
 			Next dValue
 			m_valRange = m_maxValue - m_minValue
+			' Equal values are all the minimum and get no height; a range of 1 keeps 0/0 out.
+			If m_valRange = 0 Then m_valRange = 1
 
 			If m_drawRanked Then
 				With dPen
