@@ -104,6 +104,22 @@ Public Class RulesTests
     End Sub
 
     <Fact>
+    Public Sub EngineeringFormatsAndTheirParsers()
+        Assert.Equal("1.5 T", FormatByteSize(1.5E+12, 1))
+        Assert.Equal("5E-06 m", FormatEx(0.000000005, "EngK", 3))
+        Assert.EndsWith("E+0", FormatEx(0, "Scientific"))
+        ' an infinite time is written, not divided down for ever
+        Assert.Contains("Infinity", DiffTimeFmt(Double.PositiveInfinity))
+        Assert.Equal(0.000005, UnFormatEng("5 micro"), 12)
+        Assert.Equal(0.005, UnFormatEng("5 m"), 12)
+        Assert.Equal(7.0, UnFormatEng("", 7))
+        Assert.Equal(7.0, UnFormatEng("abc", 7))
+        Assert.Equal(500.0F, UnFormatByteSize("500"))
+        Assert.Equal(204800.0F, UnFormatByteSize("200 K"))
+        Assert.Equal(1024.0F, UnFormatByteSize("1 K"))
+    End Sub
+
+    <Fact>
     Public Sub ReferenceLinesAreLabelledWithTheirOwnValues()
         Dim file As New CBenchFile
         file.InitFromFile(WriteBench("ref.csv", Steady(200)), True, 1, False, False, False, 0, 1.0)

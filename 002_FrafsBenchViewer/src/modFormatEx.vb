@@ -59,7 +59,7 @@ Module modFormatEx
 
         ElseIf (v < 1000000.0#) Then
             ' Prefixes here are decimal (1000), not the 1024-based constants. With decimals = 2,
-            ' 123456 gives Int(123457 / 10) / 1000 = "12.345 K".
+            ' 123456 gives Int(123457 / 10) / 100 = "123.45 K".
             Return Int((v + 1.0#) / expdiv) / denom & m_Suffixes1(5)
 
         ElseIf (v < 1000000000.0#) Then
@@ -69,7 +69,7 @@ Module modFormatEx
             Return Int((v / 1000.0# / 1000.0# + 1.0#) / expdiv) / denom & m_Suffixes1(7)
 
         Else
-            Return Int((v / 1000.0# / 1000.0# + 1.0#) / expdiv) / denom & m_Suffixes1(8)
+            Return Int((v / 1000.0# / 1000.0# / 1000.0# + 1.0#) / expdiv) / denom & m_Suffixes1(8)
         End If
 
     End Function
@@ -120,6 +120,11 @@ Module modFormatEx
             Return (New String("0", numIntegerPaddingZeros)) & hexStr
         End If
 
+        ' Out-of-range or omitted digit counts become 10.
+        If ((SignificantDigits < 1) Or (SignificantDigits > 10)) Then
+            SignificantDigits = 10
+        End If
+
         ' Zero skips normalisation, so FixedValue and mantissaExp stay 0.
         If Value <> 0 Then
 
@@ -134,8 +139,8 @@ Module modFormatEx
             End If
             e = 0
             ' Uses > rather than >=, so a mantissa of exactly 10 is kept with no extra exponent
-            ' step.
-            Do While (v > 10.0#)
+            ' step. An infinite value never gets smaller, so it is kept as it is.
+            Do While (v > 10.0#) AndAlso Not Double.IsInfinity(v)
                 v /= 10.0#
                 e += 1
             Loop
@@ -145,10 +150,6 @@ Module modFormatEx
                 v = ((1 / v) * 10.0#)
             End If
 
-            ' Out-of-range or omitted digit counts become 10.
-            If ((SignificantDigits < 1) Or (SignificantDigits > 10)) Then
-                SignificantDigits = 10
-            End If
             startpad = CInt(10 ^ (SignificantDigits - 1))
             ' Int is a floor, so halves round toward positive infinity. With 4 digits, 6.3583452
             ' gives Int(6358.3452 + 0.5) / 1000 = 6.358.
@@ -203,10 +204,13 @@ Module modFormatEx
             Temp = Mid$(FormatExp, 4)
             sSuffix = ""
             If (Temp = "K") Then
+                ' Nano and pico are written as milli, with the mantissa scaled to match.
                 If (mantissaExp = -12) Then
                     mantissaExp = -4
+                    FixedValue /= 1000000000.0#
                 ElseIf (mantissaExp = -9) Then
                     mantissaExp = -3
+                    FixedValue /= 1000000.0#
                 End If
                 ' Exponent 3 gives index 5 (" K"), and -6 gives index 2 (" µ").
                 sSuffix = m_Suffixes1(CShort(mantissaExp / 3.0#) + 4)
@@ -274,10 +278,11 @@ fxEng_exit:
             sb.Append(ts.Seconds.ToString("0"))
             precision_remaining -= IIf(ts.Seconds >= 10, 2, 1)
             If (precision_remaining >= 2) AndAlso (decimals >= 2) Then
-                ' Substring(1) drops the leading "0", so 20 ms gives ".02".
-                sb.Append((0.001 * ts.Milliseconds).ToString("0.00").Substring(1)) '.020
+                ' Substring(1) drops the leading "0", so 20 ms gives ".02". The digits are cut, not
+                ' rounded, so 995 ms gives ".99" and never ".00".
+                sb.Append((0.01 * (ts.Milliseconds \ 10)).ToString("0.00").Substring(1)) '.020
             ElseIf (precision_remaining >= 1) AndAlso (decimals >= 1) Then
-                sb.Append((0.001 * ts.Milliseconds).ToString("0.0").Substring(1)) '.020
+                sb.Append((0.1 * (ts.Milliseconds \ 100)).ToString("0.0").Substring(1)) '.020
             End If
             sb.Append(seconds)
         End If
@@ -332,18 +337,18 @@ fxEng_exit:
 
         'note: fractional MB/KB values do not count
         dTmpEng = 10 * UnFormatEng(v, -1.0#)
-        ' The binary factor is chosen by size. "2 M" parses to 2e6, and 2e7 * 0.1 * 1.048576 =
-        ' 2,097,152. Unparseable text gives -1.
-        If (dTmpEng > TERA) Then
+        ' The binary factor is chosen by size, and dTmpEng is ten times the value. "2 M" parses to
+        ' 2e6, and 2e7 * 0.1 * 1.048576 = 2,097,152; "500" stays 500. Unparseable text gives -1.
+        If (dTmpEng >= 10 * TERA) Then
             UnFormatByteSize = dTmpEng * 0.1 * (TERABYTE / TERA)
 
-        ElseIf (dTmpEng > 1000000000) Then
+        ElseIf (dTmpEng >= 10.0# * GIGA) Then
             UnFormatByteSize = dTmpEng * 0.1 * (GIGABYTE / GIGA)
 
-        ElseIf (dTmpEng > 1000000.0#) Then
+        ElseIf (dTmpEng >= 10.0# * MEGA) Then
             UnFormatByteSize = dTmpEng * 0.1 * (MEGABYTE / MEGA)
 
-        ElseIf (dTmpEng > 1000.0#) Then
+        ElseIf (dTmpEng >= 10.0# * KILO) Then
             UnFormatByteSize = dTmpEng * 0.1 * (KILOBYTE / KILO)
 
         Else
@@ -395,7 +400,7 @@ fxEng_exit:
 
 
         'suck up whitespace (I can extend to unformat space-delimited units here)
-        Do While (Len(Trim$(Mid$(cTmp, p, 1))) = 0)
+        Do While (p > 0) AndAlso (Len(Trim$(Mid$(cTmp, p, 1))) = 0)
             p = p - 1
         Loop
 
@@ -419,16 +424,17 @@ fxEng_exit:
 
         iMultiplier = 1
         ' The compare is Binary, so " m" (milli) and " M" (mega) stay distinct despite Option
-        ' Compare Text. An unmatched suffix leaves the number unscaled.
+        ' Compare Text. The spelled-out prefixes are tried first, so " micro" is not read as " m".
+        ' An unmatched suffix leaves the number unscaled.
         For i = 4 To -4 Step -1
-            If (InStr(1, cTmp, m_Suffixes1(i + 4), CompareMethod.Binary) = 1) Then
+            If (InStr(1, cTmp, m_Suffixes2(i + 4), CompareMethod.Binary) = 1) Then
                 test = test * (10.0# ^ (3 * i))
                 GoTo unFE_exit '
             End If
         Next
 
         For i = 4 To -4 Step -1
-            If (InStr(1, cTmp, m_Suffixes2(i + 4), CompareMethod.Binary) = 1) Then
+            If (InStr(1, cTmp, m_Suffixes1(i + 4), CompareMethod.Binary) = 1) Then
                 test = test * (10.0# ^ (3 * i))
                 GoTo unFE_exit '
             End If
