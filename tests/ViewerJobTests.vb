@@ -255,6 +255,11 @@ Public Class ViewerJobTests
             f = NewForm()
             Assert.Equal(b, CStr(f.tbbExploreRecent1.Tag))
             Assert.NotEqual(a, CStr(f.tbbExploreRecent2.Tag))
+            ' clearing the list leaves nothing to come back
+            Dim menus As List(Of ToolStripMenuItem) = DirectCast(Field(f, "m_recent"), List(Of ToolStripMenuItem))
+            Assert.True(UpdateRecentFiles("", f.tbbExploreSep1, menus, "", "", True, True, 42))
+            UpdateRecentFiles("", f.tbbExploreSep1, menus, "", "", False, True, 42)
+            Assert.Equal(RECENT_NULLFILE, CStr(f.tbbExploreRecent1.Tag))
         Finally
             f.Close()
         End Try

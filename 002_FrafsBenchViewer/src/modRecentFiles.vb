@@ -118,7 +118,7 @@ Module modRecentFiles
             For i = 0 To nummenus
                 menus.Item(i).Tag = RECENT_NULLFILE
                 menus.Item(i).Visible = False
-                DeleteSetting(AppName, sSection, "RecentFile" & CStr(i + 2))
+                DeleteSetting(AppName, sSection, "RecentFile" & CStr(i + 1))
             Next
             Return True
         End If
@@ -173,6 +173,7 @@ Module modRecentFiles
         Next
 
         j = 0
+        Dim prev As String = ""
 
         For i = 0 To nummenus
 
@@ -183,8 +184,6 @@ Module modRecentFiles
             Else
                 bExists = My.Computer.FileSystem.FileExists(curRecentFile)
             End If
-
-            Dim prev As String = ""
 
             If bExists AndAlso curRecentFile <> prev Then
                 If (j = 0) Then
