@@ -44,6 +44,10 @@ Public Class ViewerJobTests
             Key(f, Keys.Add)
             Dim zoomed As Integer = c.visibleFrameMax - c.visibleFrameMin
             Assert.True(zoomed < full)
+            ' the window's end read as a fraction of the file and set again stays where it is
+            Dim zoomedMax As Integer = c.visibleFrameMax
+            c.visibleTimeMax = c.visibleTimeMax
+            Assert.Equal(zoomedMax, c.visibleFrameMax)
             Key(f, Keys.Subtract)
             Assert.True(c.visibleFrameMax - c.visibleFrameMin > zoomed)
             Key(f, Keys.Control Or Keys.Z)

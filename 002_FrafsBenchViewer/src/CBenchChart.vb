@@ -1406,7 +1406,7 @@ Public Class CBenchChart
 
   Public Property visibleTimeMax() As Double
     Get
-      Return m_file.frameTime(m_dat.iFrMax)
+      Return xFramePos(frameno:=m_dat.iFrMax)
     End Get
     Set(ByVal Time As Double)
       ' The value is a fraction of the file, not a time. It is clamped to 1e-9..1 and applied
