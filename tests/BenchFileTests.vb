@@ -13,8 +13,9 @@ Public Class BenchFileTests
             Assert.True(cht.initialized)
             Assert.Equal(CBenchChart.eChartTypes.ctTime, cht.chartType)
             Dim stats As CBenchStats = file.GetStats(0, file.count - 1)
-            ' 199 frame times, 19 of them 40 ms; the average spans the first to the last time stamp
-            Assert.Equal((2560.0 - 10.0) / 199, stats.rAvgTime, 6)
+            ' 199 frame times, 19 of them 40 ms; the average is the span from the first to the last
+            ' time stamp over the 198 frame times it holds
+            Assert.Equal((2560.0 - 10.0) / 198, stats.rAvgTime, 6)
             Assert.Equal(40.0, stats.r1PctTime)
             Assert.Equal(19, stats.iCountLong)
         Finally

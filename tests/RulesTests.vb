@@ -11,8 +11,8 @@ Public Class RulesTests
         file.InitFromFile(WriteBench("stats.csv", times), True, 1, False, False, False, 0, 1.0)
         Dim s As CBenchStats = file.GetStats(0, file.count - 1)
         Assert.Equal(100, s.iCount)
-        ' the span from the first to the last kept time stamp (1180 - 10) over 100 frames
-        Assert.Equal(11.7, s.avgTime, 6)
+        ' the span from the first to the last kept time stamp (1180 - 10) over the 99 frame times in it
+        Assert.Equal(1170.0 / 99, s.avgTime, 6)
         ' with 100 frames the 1% and 0.1% times are the slowest frame
         Assert.Equal(100.0, s.r1PctTime)
         Assert.Equal(100.0, s.r1PmilTime)

@@ -97,9 +97,9 @@ Public Class CBenchStats
         ' first.
         Array.Sort(m_rRanks)
         m_rFpsMax = Time2Fps(m_rDiffMin)
-        ' This divides by the frame count. Example: stamps at 0 and 90 ms over 10 frames give 9
-        ' ms.
-        m_rAvgTime = rTotal / m_iCount
+        ' The span from the first to the last stamp holds count - 1 frame times. Example: stamps at
+        ' 0 and 90 ms over 10 frames give 10 ms.
+        m_rAvgTime = rTotal / (m_iCount - 1)
         ' The index is count*0.99, rounded by CInt (to even at .5), then clamped to 0..count-1.
         ' Example: 250 frames give 247.5, rounded to 248; 100 frames give 99, which is the slowest
         ' frame.
