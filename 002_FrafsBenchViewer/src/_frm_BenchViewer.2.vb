@@ -243,10 +243,11 @@ Partial Friend Class _frm_BenchViewer
         ' the form is going away.
         If m_closing Then Exit Sub
 
-        ' Only the vertical scale box is checked here. When any other panel is open, Enter still
-        ' toggles the maximized state.
+        ' An open scale box takes Enter as its OK. Otherwise Enter toggles the maximized state.
         If grpVScale.Visible Then
             grpVScaleBtnOK.PerformClick()
+        ElseIf grpHScale.Visible Then
+            grpHScaleBtnOK.PerformClick()
         Else
             xToggleMaximized()
         End If

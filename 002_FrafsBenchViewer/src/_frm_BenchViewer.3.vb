@@ -240,11 +240,14 @@ Partial Class _frm_BenchViewer
     End Sub
 
     Private Sub grpHScaleTxt1_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles grpHScaleTxt1.TextChanged
-        grpHScaleTxt3.Text = FormatTimeInterval2(m_file.frameTime(m_chts(m_pCht).visibleFrameMin), 2, True, True)
+        ' The time of the typed frame, kept inside the file.
+        Dim frame As Integer = Math.Min(Math.Max(0, SafeInt(grpHScaleTxt1.Text, m_chts(m_pCht).visibleFrameMin)), m_file.count - 1)
+        grpHScaleTxt3.Text = FormatTimeInterval2(m_file.frameTime(frame), 2, True, True)
     End Sub
 
     Private Sub grpHScaleTxt2_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles grpHScaleTxt2.TextChanged
-        grpHScaleTxt4.Text = FormatTimeInterval2(m_file.frameTime(m_chts(m_pCht).visibleFrameMax), 2, True, True)
+        Dim frame As Integer = Math.Min(Math.Max(0, SafeInt(grpHScaleTxt2.Text, m_chts(m_pCht).visibleFrameMax)), m_file.count - 1)
+        grpHScaleTxt4.Text = FormatTimeInterval2(m_file.frameTime(frame), 2, True, True)
     End Sub
 
     Private Sub grpVScaleBtnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles grpVScaleBtnOK.MouseClick, grpVScaleBtnOK.Click
