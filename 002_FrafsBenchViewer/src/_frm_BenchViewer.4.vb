@@ -583,10 +583,12 @@ Partial Friend Class _frm_BenchViewer
                 xRenderChart(c, g) 'draws into the image
 
                 'replace the image with the new one
+                SafeDispose(m_picBitmap)
                 m_picBitmap = bm
 
             Catch ex As Exception
-
+                bm.Dispose()
+                xSetStatus("unexpected error in RefreshPicturebox: " & ex.Message, -1, False)
             Finally
                 g.Dispose()
             End Try

@@ -27,7 +27,7 @@ Module modGrfxUtils
                                      Optional ByVal TabWidth As Integer = 4) 'should use textsize?
 
         TabWidth = Math.Min(Math.Max(0, TabWidth), 128)
-        Dim stringformatTmp As New StringFormat
+        Dim stringformatTmp As StringFormat = Nothing
         Dim tabwidthunits As Single
         Try
             ' NoClip lets the shadow copies extend past rct.
@@ -64,6 +64,8 @@ Module modGrfxUtils
             g.DrawString(txt, TextFont, TextBrush, rct, stringformatTmp)
         Catch
             'boo
+        Finally
+            SafeDispose(stringformatTmp)
         End Try
 
     End Sub
