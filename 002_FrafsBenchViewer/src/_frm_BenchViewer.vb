@@ -39,7 +39,7 @@ Partial Friend Class _frm_BenchViewer
   ''' GetKeyState sets the high-order bit of its result while the key is held down, so test the sign
   ''' or mask that bit rather than comparing to a fixed value.
   ''' </summary>
-  Private Declare Function GetKeyState Lib "user32" (ByVal nVirtKey As Long) As Integer
+  Private Declare Function GetKeyState Lib "user32" (ByVal nVirtKey As Integer) As Integer
 
   Private m_picBitmap As Bitmap
   ''' <summary>

@@ -52,7 +52,7 @@ Friend Module mod_Utils
 		ElseIf frametime >= 0.2 Then
 			valScale = Format(0.2*CInt(5*frametime), "0.0")
 		ElseIf frametime >= 0.02 Then
-			valScale = Format(0.02*CInt(50.0*frametime), "0.0")
+			valScale = Format(0.02*CInt(50.0*frametime), "0.00")
 		Else
 			Return "0.0"
 		End If
