@@ -1,10 +1,9 @@
-Imports LibNetText.modNetText
+Imports FrafsBenchViewer.modNetText
 Imports System.Drawing.Drawing2D
 Imports System.IO
-Imports LibNetText.modDebug
+Imports FrafsBenchViewer.modDebug
 Imports System.Runtime.InteropServices
-Imports LibNetText.modSafe
-Imports LibNetText.modMouseEvent
+Imports FrafsBenchViewer.modSafe
 
 Partial Friend Class _frm_BenchViewer
     '--- Form variables

@@ -1,7 +1,7 @@
 Option Compare Text
 Option Strict On
 
-Imports NetTextDLL.modNetText
+Imports FrafsBenchViewer.modNetText
 
 Partial Friend Class _frm_BenchViewer
     Inherits System.Windows.Forms.Form
