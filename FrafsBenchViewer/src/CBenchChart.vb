@@ -1514,9 +1514,6 @@ Public Class CBenchChart
       DebugAssert(False, "")
     End If
 
-    Dim slbd As Integer = CInt(IIf(m_statsLimited, m_dat.iFrMin, 0))
-    Dim slbu As Integer = CInt(IIf(m_statsLimited, m_dat.iFrMax, m_file.count - 1))
-
     If statsLimited Then
       m_stat = m_file.GetStats(m_dat.iFrMin, m_dat.iFrMax)
     Else

@@ -162,7 +162,6 @@ Public Class CBenchFile
 
         Dim oFile As FileInfo = Nothing
         Dim oText As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
-        Dim rLastTime As Double = 0
 
         ' Reset runs inside the Try, so any early Return below leaves the object uninitialized and
         ' earlier data lost. A cancel or error can leave the lists partly filled while
@@ -417,7 +416,6 @@ Public Class CBenchFile
     Public Sub InitFromFrapsFile(ByVal Path As String, Optional ByVal ParseStartEvent As Integer = 0)
         Dim oFile As FileInfo = Nothing
         Dim oRdr As StreamReader = Nothing
-        Dim rLastTime As Double = 0
 
         Try
 

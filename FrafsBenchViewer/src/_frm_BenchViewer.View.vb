@@ -48,8 +48,6 @@ Partial Friend Class _frm_BenchViewer
         ' Before a file is open there is no chart to choose, and the chart buttons stay unchecked.
         If m_closing OrElse Not m_file.initialized Then return
 
-        Const FN As String = "xSelectChart"
-
         ' Reselecting the current chart does nothing. The dialogs stay open and the status is
         ' kept. The scale items of the context menu start hidden, so the first selection after a
         ' load still shows the time chart's items.
@@ -122,7 +120,6 @@ Partial Friend Class _frm_BenchViewer
     End Sub
 
     Private Sub xSetPrefs()
-        Const FN As String = "xSetPrefs"
         Try
             With Me.m_prefs
                 colorScheme = .scheme.Scheme
@@ -157,7 +154,6 @@ Partial Friend Class _frm_BenchViewer
                            Optional ByVal progress As Single = -1, _
                            Optional ByVal MinimumTime As Boolean = False)
         ' !!! use STATUS_NOCHANGE to prevent text from being overwritten
-        Const FN As String = "xSetStatus"
 
         If m_closing Then Exit Sub
 
@@ -193,7 +189,6 @@ Partial Friend Class _frm_BenchViewer
     Private Sub xShowScaleForm(Optional ByVal ShowH As TriState = TriState.UseDefault, _
             Optional ByVal ShowV As TriState = TriState.UseDefault)
 
-        Const FN As String = "ShowScaleForm"
         If m_closing Then Exit Sub
 
         With Me
@@ -296,7 +291,6 @@ Partial Friend Class _frm_BenchViewer
 
     ' @FN@ xToggleMaximized
     Private Sub xToggleMaximized()
-        Const FN As String = "xToggleMaximized"
 
         If m_closing Then Exit Sub
 
@@ -311,7 +305,6 @@ Partial Friend Class _frm_BenchViewer
 
     ' @FN@ xUndo
     Private Sub xUndo()
-        Const FN As String = "xUndo"
 
         If m_closing Then Exit Sub
 
@@ -332,7 +325,6 @@ Partial Friend Class _frm_BenchViewer
 
     ' @FN@ xUpdateScaleFormValuesH
     Private Sub xUpdateScaleFormValuesH()
-        Const FN As String = "xUpdateScaleFormValuesH"
 
         If m_closing Then Exit Sub
 
@@ -355,7 +347,6 @@ Partial Friend Class _frm_BenchViewer
 
     Private Sub xUpdateTooltip()
         ' change tooltip text; activate; position; etc.
-        Const FN As String = "xUpdateTooltip"
 
         If m_closing Then Exit Sub
 
@@ -461,7 +452,6 @@ Partial Friend Class _frm_BenchViewer
 
     ' @FN@ xUpdateScaleFormLabelsV
     Private Sub xUpdateScaleFormLabelsV()
-        Const FN As String = "xUpdateScaleformLabelsV"
 
         If m_closing Then Exit Sub
 
@@ -485,7 +475,6 @@ Partial Friend Class _frm_BenchViewer
 
     ' @FN@ xUpdateScaleFormValuesV
     Private Sub xUpdateScaleFormValuesV()
-        Const FN As String = "xUpdateScaleformValuesV"
 
         If m_closing Then Exit Sub
 
@@ -518,7 +507,6 @@ Partial Friend Class _frm_BenchViewer
 
     ' @FN@ xZoom (ByVal ZoomIn As Boolean)
     Private Sub xZoom(ByVal ZoomIn As Boolean)
-        Const FN As String = "xZoom"
 
         Dim pCht As CBenchChart = Me.m_chts(Me.m_pCht)
         If Not pCht.initialized Then Exit Sub

@@ -96,13 +96,11 @@ Module modFormatEx
         Dim sSuffix As String
         Dim Temp As String
         Dim v As Double
-        Dim w As Double
-        Dim wholeDigits As Integer
         Dim wSign As Integer
         Dim Modulo As Integer
         Dim mantissaExp As Integer
         Dim startpad As Integer
-        Dim ipos As Integer, jpos As Integer
+        Dim ipos As Integer
         Dim numIntegerPaddingZeros As Integer
 
 
@@ -258,7 +256,6 @@ fxEng_exit:
         Dim Hours As String = IIf(shortSuffixes, sT_(" h %z// hour"), sT_(" hr "))
         Dim minutes As String = IIf(shortSuffixes, sT_(" m %z// minute"), sT_(" min "))
         Dim seconds As String = IIf(shortSuffixes, sT_(" s %z// second"), sT_(" sec "))
-        Dim Date0 As DateTime
         Dim sb As New Text.StringBuilder(64)
         ' Rounded to the decimals wanted before it is split, so 970 ms gives "1.0", not "0.0".
         Dim ts As TimeSpan = TimeSpan.FromMilliseconds(Round(timeMillis / m_div(decimals), MidpointRounding.AwayFromZero) * m_div(decimals))
@@ -367,7 +364,6 @@ fxEng_exit:
         Dim i As Integer
         Dim l As Integer
         Dim p As Integer
-        Dim iMultiplier As Integer
 
         ' Conversion failures are read from Err instead of thrown, so every CDbl must be checked
         ' and then cleared.
@@ -422,7 +418,6 @@ fxEng_exit:
         '//process suffix (note: we ignore decimal point)
         cTmp = Mid$(cTmp, p)
 
-        iMultiplier = 1
         ' The compare is Binary, so " m" (milli) and " M" (mega) stay distinct despite Option
         ' Compare Text. The spelled-out prefixes are tried first, so " micro" is not read as " m".
         ' An unmatched suffix leaves the number unscaled.
