@@ -1411,11 +1411,11 @@ Public Class CBenchChart
     Set(ByVal Time As Double)
       ' The value is a fraction of the file, not a time. It is clamped to 1e-9..1 and applied
       ' through visibleFrameMax.
-      Time = Math.Min(Math.Max(1.0E-09!, Time), 1.0!)
+      Time = Math.Min(Math.Max(MIN_PERCENT_X, Time), 1.0!)
 
       Dim fr1, fr2 As Integer
       ' Keeps the new end from falling below the current start.
-      fr1 = Math.Max(m_dat.iFrMin + CInt(1.0E-09! * (m_file.count - 1)), 0)
+      fr1 = Math.Max(m_dat.iFrMin + CInt(MIN_PERCENT_X * (m_file.count - 1)), 0)
       fr2 = Math.Max(CInt(Time * (m_file.count - 1)), fr1)
 
       visibleFrameMax = Math.Min(fr2, m_count - 1)
@@ -1431,11 +1431,11 @@ Public Class CBenchChart
       Return xFramePos(frameno:=m_dat.iFrMin)
     End Get
     Set(ByVal Time As Double)
-      Time = Math.Min(Math.Max(1.0E-09!, Time), 1.0!)
+      Time = Math.Min(Math.Max(MIN_PERCENT_X, Time), 1.0!)
 
       Dim fr1, fr2 As Integer
       ' Keeps the new start from passing the current end.
-      fr1 = m_dat.iFrMax - CInt(1.0E-09! * (m_file.count - 1))
+      fr1 = m_dat.iFrMax - CInt(MIN_PERCENT_X * (m_file.count - 1))
       fr2 = Math.Min(CInt(Time * (m_file.count - 1)), fr1)
 
       visibleFrameMin = Math.Max(fr2, 0)

@@ -320,7 +320,7 @@ Partial Friend Class _frm_BenchViewer
                             .LargeChange = m_chts(m_pCht).visibleFrameMax - m_chts(m_pCht).visibleFrameMin
                             .Value = m_chts(m_pCht).visibleFrameMin
                         End With
-                        xSelectChart(0)
+                        xSelectChart(eCharts.ecTime)
                         xSetStatus("", -1, False)
                     End With
 
@@ -505,7 +505,7 @@ Partial Friend Class _frm_BenchViewer
     End Sub
     Private Function xMouseRect(ByVal nX As Single, ByVal nY As Single) As er
         ' Only the first four rectangles are tested, and the first match wins where they overlap.
-        For i As Integer = 0 To 3
+        For i As Integer = er._rect_first To er._rect_last
             If m_rects(i).Contains(nX, nY) Then
                 Return i
             End If

@@ -75,11 +75,11 @@ Partial Class _frm_BenchViewer
                     xUpdateScaleFormValuesV()
                 End If
             ElseIf .KeyCode = Keys.F5 Then
-                xSelectChart(0)
+                xSelectChart(eCharts.ecTime)
             ElseIf .KeyCode = Keys.F6 Then
-                xSelectChart(1)
+                xSelectChart(eCharts.ecFPS)
             ElseIf .KeyCode = Keys.F7 Then
-                xSelectChart(2)
+                xSelectChart(eCharts.ecRank)
             ElseIf .KeyCode = Keys.Add Then
                 xZoom(True)
             ElseIf .KeyCode = Keys.Subtract Then
@@ -133,7 +133,7 @@ Partial Class _frm_BenchViewer
             m_pAction = eTimerActions.etExploreBench
             ' The folder open is queued as a timer action due 500 ms from now instead of running
             ' inside Load.
-            m_stopwatch_time1 = m_stopwatch.ElapsedMilliseconds + 500
+            m_stopwatch_time1 = m_stopwatch.ElapsedMilliseconds + TIMEOUT_EXPLORE
         End If
     End Sub
 
@@ -631,15 +631,15 @@ Partial Class _frm_BenchViewer
     End Sub
 
     Private Sub tbTime_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbTime.Click
-        xSelectChart(0)
+        xSelectChart(eCharts.ecTime)
     End Sub
 
     Private Sub tbFPS_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbFPS.Click
-        xSelectChart(1)
+        xSelectChart(eCharts.ecFPS)
     End Sub
 
     Private Sub tbRank_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbRank.Click
-        xSelectChart(2)
+        xSelectChart(eCharts.ecRank)
     End Sub
 
     Private Sub tbbAbout_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbbAbout.Click
@@ -673,7 +673,7 @@ Partial Class _frm_BenchViewer
         For Each item As ToolStripMenuItem In m_recent
             ' The ":recent:" tag marks an empty slot, which stays hidden. The separator shows only
             ' when a real folder is listed.
-            If ":recent:" = CStr(item.Tag) Then
+            If RECENT_NULLFILE = CStr(item.Tag) Then
                 item.Visible = False
             Else
                 visible = True
@@ -696,7 +696,7 @@ Partial Class _frm_BenchViewer
     Private Sub tbbExploreRecent_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbbExploreRecent1.Click, tbbExploreRecent2.Click, tbbExploreRecent3.Click, tbbExploreRecent4.Click
         Dim path As String = CStr(DirectCast(sender, ToolStripMenuItem).Tag)
         ' Empty slots are hidden when the menu opens, so this branch is not expected.
-        If path = ":recent:" Then
+        If path = RECENT_NULLFILE Then
             DebugAssert(False, "")
         ElseIf Not My.Computer.FileSystem.DirectoryExists(path) Then
             MsgBox(sT_("Folder '%1' not found", path), MsgBoxStyle.Exclamation)

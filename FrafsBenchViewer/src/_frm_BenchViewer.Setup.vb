@@ -85,7 +85,7 @@ Partial Friend Class _frm_BenchViewer
     Private m_prefs As New CPrefs
 
     ' ring mouse event buffer
-    Private m_bufMouse As New CFrRingbuf_MouseEvents(8)
+    Private m_bufMouse As New CFrRingbuf_MouseEvents(MOUSELASTCOUNT)
     ''' <summary>
     ''' The stopwatch starts when the fields are initialised, before the constructor body runs.
     ''' </summary>
@@ -127,9 +127,9 @@ Partial Friend Class _frm_BenchViewer
         m_chtRank = New CBenchChart(CBenchChart.eChartTypes.ctRank, picTime, sT_("Rank"))
 
         ' keep track of all charts, chart types
-        m_chts(0) = m_chtTime
-        m_chts(1) = m_chtFPS
-        m_chts(2) = m_chtRank
+        m_chts(eCharts.ecTime) = m_chtTime
+        m_chts(eCharts.ecFPS) = m_chtFPS
+        m_chts(eCharts.ecRank) = m_chtRank
 
         ' set startup chart
         m_pCht = eCharts.ecTime
@@ -164,10 +164,10 @@ Partial Friend Class _frm_BenchViewer
 
             ' update recent file lists
             ' -----------------------------------------------
-            .tbbExploreRecent1.Tag = ":recent:"                          ' tag the menu items
-            .tbbExploreRecent2.Tag = ":recent:"
-            .tbbExploreRecent3.Tag = ":recent:"
-            .tbbExploreRecent4.Tag = ":recent:"
+            .tbbExploreRecent1.Tag = RECENT_NULLFILE                     ' tag the menu items
+            .tbbExploreRecent2.Tag = RECENT_NULLFILE
+            .tbbExploreRecent3.Tag = RECENT_NULLFILE
+            .tbbExploreRecent4.Tag = RECENT_NULLFILE
             ' The order in which items are added to m_recent is the order of the recent-file slots
             ' in the menu.
             m_recent.Add(.tbbExploreRecent1)                             ' <- keep in our member variable for later

@@ -60,7 +60,7 @@ Partial Friend Class _frm_BenchViewer
 
         With Me
             Select Case Index
-                Case 0
+                Case eCharts.ecTime
                     m_pCht = eCharts.ecTime
                     .ctxItemStdV.Visible = True
                     .ctxItemStdH.Visible = True
@@ -74,7 +74,7 @@ Partial Friend Class _frm_BenchViewer
                     .ctxItemStdH_Med.Visible = True
                     .ctxItemStdH_Short.Visible = True
 
-                Case 1
+                Case eCharts.ecFPS
                     m_pCht = eCharts.ecFPS
                     .ctxItemStdV.Visible = True
                     .ctxItemStdH.Visible = True
@@ -89,7 +89,7 @@ Partial Friend Class _frm_BenchViewer
                     .ctxItemStdH_Short.Visible = True
 
                 ' The parent menus are hidden, so their sub-items are left as they were.
-                Case 2
+                Case eCharts.ecRank
                     m_pCht = eCharts.ecRank
                     .ctxItemStdV.Visible = False
                     .ctxItemStdH.Visible = False

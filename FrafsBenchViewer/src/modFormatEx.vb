@@ -54,15 +54,15 @@ Module modFormatEx
         Dim denom As Integer = m_div(3 - decimals)
 
         ' Below 1000 the whole number is returned with no suffix, and decimals has no effect.
-        If (v < 1000) Then
+        If (v < KILO) Then
             Return Int(v)
 
-        ElseIf (v < 1000000.0#) Then
+        ElseIf (v < MEGA) Then
             ' Prefixes here are decimal (1000), not the 1024-based constants. With decimals = 2,
             ' 123456 gives Int(123457 / 10) / 100 = "123.45 K".
             Return Int((v + 1.0#) / expdiv) / denom & m_Suffixes1(5)
 
-        ElseIf (v < 1000000000.0#) Then
+        ElseIf (v < GIGA) Then
             Return Int((v / 1000.0# + 1.0#) / expdiv) / denom & m_Suffixes1(6)
 
         ElseIf (v < TERA) Then
