@@ -9,9 +9,9 @@ Public Class MouseTests
         Dim f As _frm_BenchViewer = OpenForm(400)
         Try
             Dim rects As RectangleF() = DirectCast(Field(f, "m_rects"), RectangleF())
-            Dim main As RectangleF = rects(_frm_BenchViewer.er.main)
-            Assert.Equal(_frm_BenchViewer.er.main, Call_(f, "xMouseRect", main.X + 10, main.Y + 10))
-            Dim minH As RectangleF = rects(_frm_BenchViewer.er.minH)
+            Dim main As RectangleF = rects(_frm_BenchViewer.eMouseRects.main)
+            Assert.Equal(_frm_BenchViewer.eMouseRects.main, Call_(f, "xMouseRect", main.X + 10, main.Y + 10))
+            Dim minH As RectangleF = rects(_frm_BenchViewer.eMouseRects.minH)
             Assert.True(minH.Top >= main.Bottom AndAlso minH.Height > 0)
             Dim x As Single = minH.Right - 5, y As Single = minH.Top + minH.Height / 2
             Mouse(f, "pic_MouseDown", x, y)
@@ -34,7 +34,7 @@ Public Class MouseTests
         Dim f As _frm_BenchViewer = OpenForm(3000)
         Try
             Key(f, Keys.Add)
-            Dim main As RectangleF = DirectCast(Field(f, "m_rects"), RectangleF())(_frm_BenchViewer.er.main)
+            Dim main As RectangleF = DirectCast(Field(f, "m_rects"), RectangleF())(_frm_BenchViewer.eMouseRects.main)
             Dim x As Single = main.X + main.Width / 2, y As Single = main.Y + main.Height / 2
             Mouse(f, "pic_MouseDown", x, y)
             Mouse(f, "pic_MouseMove", x, y)
@@ -61,7 +61,7 @@ Public Class MouseTests
                 Call_(f, "pic_MouseMove", f.picTime, New MouseEventArgs(MouseButtons.None, 0, CInt(pt.X), CInt(pt.Y), 0))
             Next
             Assert.True(DirectCast(Field(f, "m_tip"), ToolTip).Active)
-            Assert.Equal(_frm_BenchViewer.mm.crosshairs, Field(f, "m_mouseMode"))
+            Assert.Equal(_frm_BenchViewer.eMouseModes.crosshairs, Field(f, "m_mouseMode"))
         Finally
             f.Close()
         End Try

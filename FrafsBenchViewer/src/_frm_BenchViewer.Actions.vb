@@ -29,7 +29,7 @@ Partial Friend Class _frm_BenchViewer
                 Case eTimerActions.etUpdateUI
                     Dim elapsed As Long = m_stopwatch.ElapsedMilliseconds
                     If elapsed >= m_stopwatch_time1 Then
-                        If Me.grpHScale.Visible AndAlso m_mouseMode = mm.trimX Then
+                        If Me.grpHScale.Visible AndAlso m_mouseMode = eMouseModes.trimX Then
                             xUpdateScaleFormValuesH()
                         End If
                         m_stopwatch_time1 = elapsed + TIMEOUT_UPDATE
@@ -44,7 +44,7 @@ Partial Friend Class _frm_BenchViewer
     Private Sub xCopyChartImage()
         If m_closing Then Return
 
-        xMouseModePush(mm.wait)
+        xMouseModePush(eMouseModes.wait)
         Dim bm As Bitmap = Nothing
         Dim g As Graphics = Nothing
         Try
@@ -73,30 +73,30 @@ Partial Friend Class _frm_BenchViewer
         ' The exception is caught above, so the wait cursor is always popped.
         xMouseModePop()
     End Sub
-    Private Sub xDrawMouseRects(ByRef g As Graphics, ByVal rect As er)
+    Private Sub xDrawMouseRects(ByRef g As Graphics, ByVal rect As eMouseRects)
         If m_closing Then Return
         If Not m_file.initialized Then Return
 
         Select Case rect
             ' Only the three resize handles get a hatch. Other areas draw nothing.
-            Case er.minH, er.maxH, er.maxV
+            Case eMouseRects.minH, eMouseRects.maxH, eMouseRects.maxV
                 Dim myBrush As Brush = Nothing
                 Try
                     myBrush = New HatchBrush(HatchStyle.LightUpwardDiagonal, Color.Transparent, colorTransparent(128, m_prefs.scheme.colorHatch))
 
                     Dim r As Rectangle
                     Select Case rect
-                        Case er.minH
-                            With m_rects(er.minH)
+                        Case eMouseRects.minH
+                            With m_rects(eMouseRects.minH)
                                 ' The single values are converted to whole pixels.
                                 r = New Rectangle(.Left, .Top, .Width, .Height)
                             End With
-                        Case er.maxH
-                            With m_rects(er.maxH)
+                        Case eMouseRects.maxH
+                            With m_rects(eMouseRects.maxH)
                                 r = New Rectangle(.Left, .Top, .Width, .Height)
                             End With
-                        Case er.maxV
-                            With m_rects(er.maxV)
+                        Case eMouseRects.maxV
+                            With m_rects(eMouseRects.maxV)
                                 r = New Rectangle(.Left, .Top, .Width, .Height)
                             End With
                     End Select
@@ -256,7 +256,7 @@ Partial Friend Class _frm_BenchViewer
         ' half-loaded file.
         Timer1.Enabled = False
 
-        xMouseModePush(mm.wait)
+        xMouseModePush(eMouseModes.wait)
         xResetForm()
         m_running = True
 
@@ -374,7 +374,7 @@ Partial Friend Class _frm_BenchViewer
         If f2 = f1 Then Return
 
         Select Case m_pRect
-            Case er.main
+            Case eMouseRects.main
                 'do the pan
                 '   record the old translation value so we know when it has changed
                 If cht.zoomFactorX > 1.01 Then
@@ -383,13 +383,13 @@ Partial Friend Class _frm_BenchViewer
                     cht.SetTranslateX(f1 - f2, False)
                     ' The pan mode is pushed only once per drag, so the stack holds a single entry
                     ' to pop.
-                    If m_mouseMode <> mm.pan Then
-                        xMouseModePush(mm.pan)
+                    If m_mouseMode <> eMouseModes.pan Then
+                        xMouseModePush(eMouseModes.pan)
                     End If
                     bRefresh = True
                 End If
 
-            Case er.minH
+            Case eMouseRects.minH
                 'calculate the new data location of the mouse
                 If f2 = f1 Then Return
                 Dim offs1 As Integer = cht.visibleFrameMin
@@ -408,7 +408,7 @@ Partial Friend Class _frm_BenchViewer
                     bRefresh = True
                 End If
 
-            Case er.maxH
+            Case eMouseRects.maxH
                 'calculate the new data location of the mouse
                 If f2 = f1 Then Return
                 Dim offs2 As Integer = cht.visibleFrameMax
@@ -433,10 +433,10 @@ Partial Friend Class _frm_BenchViewer
 
         Dim deltaY As Single
         Select Case m_pRect
-            Case er.maxV
+            Case eMouseRects.maxV
                 ' The drag is scaled to twice the rectangle height. With a height of 200 and a
                 ' move of 10 pixels, deltaY = 0.1 and trimYMax grows by 10%.
-                deltaY = 2 * (eY - eYvirtual) / (m_rects(er.maxV).Height)
+                deltaY = 2 * (eY - eYvirtual) / (m_rects(eMouseRects.maxV).Height)
 
                 ' Moves under 0.25% are ignored so that tiny jitters add no undo entries.
                 If Math.Abs(deltaY) < 0.0025 Then Return
@@ -455,25 +455,25 @@ Partial Friend Class _frm_BenchViewer
 
         End Select
     End Sub
-    Private Sub xMouseModeSet(ByVal c As mm)
+    Private Sub xMouseModeSet(ByVal c As eMouseModes)
         If m_closing Then Return
         Dim pic As PictureBox = m_chts(m_pCht).pictureBoxCtl
         Select Case c
-            Case mm.trimX
+            Case eMouseModes.trimX
                 pic.Cursor = xGetCursorFromImage(ImageList1.Images(4))
                 xShowScaleForm(TriState.UseDefault, TriState.False)
-            Case mm.trimY
+            Case eMouseModes.trimY
                 pic.Cursor = xGetCursorFromImage(ImageList1.Images(3))
                 xShowScaleForm(TriState.False, TriState.UseDefault)
-            Case mm.pan 'panning
+            Case eMouseModes.pan 'panning
                 pic.Cursor = Cursors.NoMoveHoriz
                 xShowScaleForm(TriState.False, TriState.False)
-            Case mm.crosshairs
+            Case eMouseModes.crosshairs
                 pic.Cursor = Cursors.Cross
                 xShowScaleForm(TriState.False, TriState.False)
             ' The wait mode leaves the scale boxes as they are. Every other mode sets their
             ' visibility.
-            Case mm.wait
+            Case eMouseModes.wait
                 pic.Cursor = Cursors.WaitCursor
             Case Else
                 pic.Cursor = Cursors.Default
@@ -485,13 +485,13 @@ Partial Friend Class _frm_BenchViewer
 
         ' An empty stack falls back to the default mode instead of failing.
         If m_modestack.Count = 0 Then
-            xMouseModeSet(mm._default)
+            xMouseModeSet(eMouseModes._default)
         Else
             xMouseModeSet(m_modestack.First.Value)
             m_modestack.RemoveFirst()
         End If
     End Sub
-    Private Sub xMouseModePush(ByVal c As mm)
+    Private Sub xMouseModePush(ByVal c As eMouseModes)
         ' When c is already current nothing is pushed, so the next Pop restores whatever mode was
         ' saved before.
         If c.Equals(m_mouseMode) Then Return
@@ -501,18 +501,18 @@ Partial Friend Class _frm_BenchViewer
     Private Sub xMouseModeReset()
         If m_closing Then Return
         m_modestack.Clear()
-        xMouseModeSet(mm._default)
+        xMouseModeSet(eMouseModes._default)
     End Sub
-    Private Function xMouseRect(ByVal nX As Single, ByVal nY As Single) As er
+    Private Function xMouseRect(ByVal nX As Single, ByVal nY As Single) As eMouseRects
         ' Only the first four rectangles are tested, and the first match wins where they overlap.
-        For i As Integer = er._rect_first To er._rect_last
+        For i As Integer = eMouseRects._rect_first To eMouseRects._rect_last
             If m_rects(i).Contains(nX, nY) Then
                 Return i
             End If
         Next
 
         ' A point outside all rectangles returns _none.
-        Return er._none
+        Return eMouseRects._none
     End Function
     Private Sub xPaintHandler(ByRef pic As PictureBox, ByRef g As Graphics)
         If m_closing Then Return
@@ -606,19 +606,19 @@ Partial Friend Class _frm_BenchViewer
         ' The wait cursor is shown only for dense data (more than 100 frames per pixel) and never
         ' during a drag. The pop below uses the same test so the push and pop stay paired.
         If Not m_InMouseDownX AndAlso Not m_InMouseDownY AndAlso cht.framesPerPixel > 100 Then
-            xMouseModePush(mm.wait)
+            xMouseModePush(eMouseModes.wait)
         End If
 
         '1. mouse rects
         If m_showMouseRects Then
             xDrawMouseRects(g, m_pRect)
             Select Case m_pRect
-                Case er.minH, er.maxH
+                Case eMouseRects.minH, eMouseRects.maxH
                     ' Resizing handles get their scale box opened and updated while the mouse is
                     ' over them.
                     If Not Me.grpHScale.Visible Then xShowScaleForm(TriState.UseDefault, TriState.UseDefault)
                     xUpdateScaleFormValuesH()
-                Case er.maxV
+                Case eMouseRects.maxV
                     If Not Me.grpVScale.Visible Then xShowScaleForm(TriState.UseDefault, TriState.UseDefault)
                     xUpdateScaleFormValuesV()
             End Select
@@ -673,7 +673,7 @@ Partial Friend Class _frm_BenchViewer
     End Sub
     Private Sub xSaveChartImageAs()
         If m_closing Then Return
-        xMouseModePush(mm.wait)
+        xMouseModePush(eMouseModes.wait)
         xShowScaleForm(TriState.False, TriState.False)
 
         Dim bm As Bitmap

@@ -150,10 +150,10 @@ Partial Class _frm_BenchViewer
         Dim axisY As Single = c.pictureBoxCtl.Height - 2 * c.plotMarginY
         Dim half As Single = 0.5F * c.plotWidth
         Dim stripH As Single = c.pictureBoxCtl.Height - axisY
-        m_rects(er.main) = New RectangleF(c.plotMarginX1, 0, c.plotWidth, axisY)
-        m_rects(er.maxV) = New RectangleF(0, 0, c.plotMarginX1, axisY)
-        m_rects(er.minH) = New RectangleF(c.plotMarginX1, axisY, half, stripH)
-        m_rects(er.maxH) = New RectangleF(c.plotMarginX1 + half, axisY, half, stripH)
+        m_rects(eMouseRects.main) = New RectangleF(c.plotMarginX1, 0, c.plotWidth, axisY)
+        m_rects(eMouseRects.maxV) = New RectangleF(0, 0, c.plotMarginX1, axisY)
+        m_rects(eMouseRects.minH) = New RectangleF(c.plotMarginX1, axisY, half, stripH)
+        m_rects(eMouseRects.maxH) = New RectangleF(c.plotMarginX1 + half, axisY, half, stripH)
     End Sub
 
     Private Sub grpHScaleBtnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles grpHScaleBtnOK.MouseClick, grpHScaleBtnOK.Click
@@ -352,7 +352,7 @@ Partial Class _frm_BenchViewer
     End Sub
 
     Private Sub pic_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles picTime.DoubleClick
-        If m_mouseMode = mm._default Then
+        If m_mouseMode = eMouseModes._default Then
             xToggleMaximized()
         End If
     End Sub
@@ -374,7 +374,7 @@ Partial Class _frm_BenchViewer
         m_bufMouse.Append(New CFrRingbuf_MouseEvents.TMouseEvents(e.X, e.Y, m_stopwatch.ElapsedMilliseconds, True))
         m_pRect = xMouseRect(e.X, e.Y)
         Select Case m_pRect
-            Case er.main
+            Case eMouseRects.main
                 If grpHScale.Visible Then
                     Dim loc As Point = grpHScale.Location
                     Dim sz As Size = grpHScale.Size
@@ -394,15 +394,15 @@ Partial Class _frm_BenchViewer
                     End If
                 End If
                 m_InMouseDownX = True
-            Case er.minH, er.maxH
+            Case eMouseRects.minH, eMouseRects.maxH
                 ' show the X scale form as the user is now trimming the x axis
                 xShowScaleForm(TriState.True, TriState.False)
-                xMouseModePush(mm.trimX)
+                xMouseModePush(eMouseModes.trimX)
                 m_InMouseDownX = True
-            Case er.maxV
+            Case eMouseRects.maxV
                 ' show the Y scale form as the user is now trimming the y axis
                 xShowScaleForm(TriState.False, TriState.True)
-                xMouseModePush(mm.trimY)
+                xMouseModePush(eMouseModes.trimY)
                 m_InMouseDownY = True
         End Select
     End Sub
@@ -413,7 +413,7 @@ Partial Class _frm_BenchViewer
         With m_chts(m_pCht)
             If Not .initialized Then Return
 
-            m_pRect = er._none
+            m_pRect = eMouseRects._none
             m_tip.Active = False
 
             ' Leaving the chart drops any drag or trim mode, so no stale mode survives re-entry.
@@ -445,7 +445,7 @@ Partial Class _frm_BenchViewer
 
             Dim x_avg As Single = average.X
             Dim y_avg As Single = average.Y
-            Dim pRectOld As er = m_pRect
+            Dim pRectOld As eMouseRects = m_pRect
             ' The region is taken from the averaged pointer position, so small jitter at a margin
             ' edge does not flip the hover state.
             m_pRect = xMouseRect(x_avg, y_avg)
@@ -453,39 +453,39 @@ Partial Class _frm_BenchViewer
             Dim doRefresh As Boolean = False
             If m_showMouseRects Then
                 ' If no longer over rect remove rect
-                If m_pRect = er.main OrElse m_pRect = er._none Then
+                If m_pRect = eMouseRects.main OrElse m_pRect = eMouseRects._none Then
                     ' The highlight is only hidden when the oldest buffered sample also lies
                     ' outside the margins. Both samples must agree before the state changes either
                     ' way.
                     Select Case xMouseRect(m_bufMouse.PeekFirst().X, m_bufMouse.PeekFirst().Y)
-                        Case er.main, er._none
+                        Case eMouseRects.main, eMouseRects._none
                             m_showMouseRects = False
                             doRefresh = True
                     End Select
                 End If
             Else
-                If m_pRect = er.maxV Then
+                If m_pRect = eMouseRects.maxV Then
                     xSetStatus(sT_("Click or drag in shaded margin to trim vertical scale"), -1.0F, False)
-                ElseIf m_pCht <> eCharts.ecRank AndAlso (m_pRect = er.minH OrElse m_pRect = er.maxH) Then
+                ElseIf m_pCht <> eCharts.ecRank AndAlso (m_pRect = eMouseRects.minH OrElse m_pRect = eMouseRects.maxH) Then
                     xSetStatus(sT_("Click or drag in shaded margin to trim horizontal scale"), -1.0F, False)
                 ElseIf grpHScale.Visible OrElse grpVScale.Visible Then
                     xSetStatus(sT_("Click or hit Escape key to hide scale editor"), -1.0F, False)
                 End If
                 Select Case m_pCht
                     Case eCharts.ecTime, eCharts.ecFPS
-                        If m_pRect = er.minH OrElse m_pRect = er.maxH Then
+                        If m_pRect = eMouseRects.minH OrElse m_pRect = eMouseRects.maxH Then
                             Select Case xMouseRect(m_bufMouse.PeekFirst().X, m_bufMouse.PeekFirst().Y)
                                 ' If now over rect draw rect
-                                Case er.minH, er.maxH
+                                Case eMouseRects.minH, eMouseRects.maxH
                                     m_showMouseRects = True
                                     doRefresh = True
                             End Select
                         End If
                 End Select
-                If m_pRect = er.maxV Then
+                If m_pRect = eMouseRects.maxV Then
                     Select Case xMouseRect(m_bufMouse.PeekFirst().X, m_bufMouse.PeekFirst().Y)
                         ' If now over rect draw rect
-                        Case er.maxV
+                        Case eMouseRects.maxV
                             m_showMouseRects = True
                             doRefresh = True
                     End Select
@@ -498,12 +498,12 @@ Partial Class _frm_BenchViewer
                 xMouseDownProcY(chart, e.Y, doRefresh)
             End If
 
-            If m_mouseMode = mm.pan Then
-                If m_pRect <> er.main OrElse Not m_InMouseDownX Then
+            If m_mouseMode = eMouseModes.pan Then
+                If m_pRect <> eMouseRects.main OrElse Not m_InMouseDownX Then
                     ' Pan mode ends once the button is up or the pointer has left the main area,
                     ' confirmed by the oldest buffered sample.
                     Select Case xMouseRect(m_bufMouse.PeekFirst().X, m_bufMouse.PeekFirst().Y)
-                        Case er.main
+                        Case eMouseRects.main
                         Case Else
                             xMouseModePop()
                     End Select
@@ -559,7 +559,7 @@ Partial Class _frm_BenchViewer
             ' The wheel is ignored while dragging, on the rank chart, and over the trim margins.
             If m_InMouseDownX OrElse m_InMouseDownY Then
             ElseIf .chartType = CBenchChart.eChartTypes.ctRank Then
-            ElseIf m_pRect = er.minH OrElse m_pRect = er.maxH OrElse m_pRect = er.maxV Then
+            ElseIf m_pRect = eMouseRects.minH OrElse m_pRect = eMouseRects.maxH OrElse m_pRect = eMouseRects.maxV Then
             Else
                 ' The anchor frame is taken once, before any zoom step, so every step in this
                 ' wheel event zooms around the same frame.

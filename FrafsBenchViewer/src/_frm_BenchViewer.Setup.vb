@@ -60,14 +60,14 @@ Partial Friend Class _frm_BenchViewer
     Private m_tip As New ToolTip
 
     ' mouse input modes
-    Private m_mouseMode As mm = mm._default
+    Private m_mouseMode As eMouseModes = eMouseModes._default
     ''' <summary>
     ''' This is used as a stack, so earlier modes can be restored in reverse order.
     ''' </summary>
-    Private m_modestack As New LinkedList(Of mm)    ' <- stack of previous m_mouseMode settings
+    Private m_modestack As New LinkedList(Of eMouseModes)    ' <- stack of previous m_mouseMode settings
 
     ' active rectangle
-    Private m_pRect As er = er._none
+    Private m_pRect As eMouseRects = eMouseRects._none
     ''' <summary>
     ''' The declared bound is the last index, so this holds four rectangles at 0 to 3.
     ''' </summary>

@@ -24,7 +24,7 @@ Partial Friend Class _frm_BenchViewer
     ''' This indexes m_rects. _rect_first and _rect_last span the valid indices 0..3, and _none (-1)
     ''' is never a valid index.
     ''' </summary>
-    Friend Enum er
+    Friend Enum eMouseRects
         _none = -1
         _rect_first = 0
         minH = 0
@@ -33,7 +33,7 @@ Partial Friend Class _frm_BenchViewer
         main = 3
         _rect_last = 3
     End Enum
-    Friend Enum mm
+    Friend Enum eMouseModes
         _default = 0
         trimX = 1
         trimY = 2
@@ -217,7 +217,7 @@ Partial Friend Class _frm_BenchViewer
                     ' The dialog sits 20 px above the minH strip at the bottom of the picture box.
                     ' With a box height of 400, a dialog height of 100 and a strip height of 30, Y
                     ' is 250.
-                    .Location = New Point(leftX, pb.Height - .Height - CInt(Me.m_rects(er.minH).Height) - 20)
+                    .Location = New Point(leftX, pb.Height - .Height - CInt(Me.m_rects(eMouseRects.minH).Height) - 20)
                 End With
 
                 ' H is hidden before V is shown, and V before H, so at most one scale dialog is
@@ -226,7 +226,7 @@ Partial Friend Class _frm_BenchViewer
                 .grpHScale.Show()
 
                 ' set focus to one of the textboxes
-                If Me.m_pRect = er.maxH Then
+                If Me.m_pRect = eMouseRects.maxH Then
                     .grpHScaleTxt2.Focus()
                     .grpHScaleTxt2.SelectAll()
                 Else
@@ -335,7 +335,7 @@ Partial Friend Class _frm_BenchViewer
             ' The time boxes show the file times at the two visible frame bounds.
             .grpHScaleTxt3.Text = FormatTimeInterval2(m_file.frameTime(pCht.visibleFrameMin), 2, True, False)
             .grpHScaleTxt4.Text = FormatTimeInterval2(m_file.frameTime(pCht.visibleFrameMax), 2, True, False)
-            If Me.m_pRect = er.maxH Then
+            If Me.m_pRect = eMouseRects.maxH Then
                 .grpHScaleTxt2.Focus()
                 .grpHScaleTxt2.SelectAll()
             Else
@@ -359,13 +359,13 @@ Partial Friend Class _frm_BenchViewer
         oPic = pCht.pictureBoxCtl
 
         ' The tooltip appears only over the main rect. The mouse mode is left alone here.
-        If Not Me.m_pRect = er.main Then
+        If Not Me.m_pRect = eMouseRects.main Then
             ' just escape; don't change mouse mode yet, because maybe we're in trim mode
             m_tip.Active = False
             Exit Sub
         End If
 
-        If Me.m_mouseMode = mm.pan Then
+        If Me.m_mouseMode = eMouseModes.pan Then
             m_tip.Active = False
             Exit Sub
         End If
@@ -409,7 +409,7 @@ Partial Friend Class _frm_BenchViewer
         Dim showX As Int32
         ' Every exit above this point calls xMouseModeReset, so crosshairs are pushed only when a
         ' tip is shown.
-        xMouseModePush(mm.crosshairs)
+        xMouseModePush(eMouseModes.crosshairs)
         Const cursorOffsetX As Int32 = 1
         Const cursorOffsetY As Int32 = 1
         Dim cursorSize As Size = oPic.Cursor.Size
