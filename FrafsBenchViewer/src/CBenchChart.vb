@@ -149,8 +149,8 @@ Public Class CBenchChart
   Public Sub AddUndo(ByVal IsX As Boolean)
     If IsX Then
       AddUndo(True, True)
-      For Each cho In m_sisters
-        cho.AddUndo(True, True)
+      For Each sister In m_sisters
+        sister.AddUndo(True, True)
       Next
     Else
       AddUndo(False, True)
@@ -330,17 +330,17 @@ Public Class CBenchChart
         End With 'm_file (increased readability)
 
       ElseIf m_pType = eChartTypes.ctFPS Then
-        Dim TmMax As Single
-        Dim TmMin As Single
-        Dim tmDif As Single
-        TmMin = m_dat.rFpMin
-        TmMax = m_dat.rFpMax
+        Dim FpMax As Single
+        Dim FpMin As Single
+        Dim fpDif As Single
+        FpMin = m_dat.rFpMin
+        FpMax = m_dat.rFpMax
 
-        tmDif = TmMax - TmMin
+        fpDif = FpMax - FpMin
 
         Dim L As Single
         With m_file
-          L = plotHeightMax * CSng(Math.Max(Time2Fps(m_file(iFrMin)) - TmMin, 0) / tmDif)
+          L = plotHeightMax * CSng(Math.Max(Time2Fps(m_file(iFrMin)) - FpMin, 0) / fpDif)
 
           Dim X As Single
           Dim i As Integer
@@ -349,7 +349,7 @@ Public Class CBenchChart
           For i = iFrMin To iFrMax Step stepFrames
             X = plotStartX + plotWidth * (i - iFrMin) / iFrDif
 
-            H = Math.Min(plotHeightMax, plotHeightMax * CSng(Math.Max(Time2Fps(m_file(i)) - TmMin, 0) / tmDif))
+            H = Math.Min(plotHeightMax, plotHeightMax * CSng(Math.Max(Time2Fps(m_file(i)) - FpMin, 0) / fpDif))
 
             If L > H Then L = H - 2.0F
             g.DrawLine(pd, X + 0.5F * minWidthPerStep, plotHeight - CInt(L), X + 0.5F * minWidthPerStep, plotHeight - CInt(H) + 0.5F * minWidthPerStep)
@@ -409,8 +409,8 @@ Public Class CBenchChart
         Dim pY As Single
 
         For j = iFrMin To iFrMax Step stepFrames
-          pX = CSng(m_plotX(j))
-          pY = CSng(m_plotY(j))
+          pX = m_plotX(j)
+          pY = m_plotY(j)
 
           Dim rc As New RectangleF(pX - xxStart, pY - xyStart, xxWidth, xyWidth)
           g.FillRectangle(bd, rc)
@@ -490,7 +490,7 @@ Public Class CBenchChart
 
           Dim i As Integer
           Dim xpos As Single
-          Dim ypos As Single
+          Dim labelX As Single
           Dim Str As String
           Dim strSz As Size
           For i = iFrMin To iFrMax
@@ -498,7 +498,7 @@ Public Class CBenchChart
             ' start.
             If (i Mod dt) = 0 Then
               xpos = CSng(plotStartX + (plotWidth * ((i - iFrMin) / iFrDif)))
-              g.DrawLine(Pens.Black, xpos, plotHeight, xpos, CSng(plotHeight + 2))
+              g.DrawLine(Pens.Black, xpos, plotHeight, xpos, plotHeight + 2)
 
               If m_XFrames Then
                 Str = i
@@ -507,8 +507,8 @@ Public Class CBenchChart
               End If
 
               strSz = TextRenderer.MeasureText(Str, ft)
-              ypos = xpos - CInt(0.5 * strSz.Width)
-              g.DrawString(Str, ft, tb, CSng(ypos), CSng(plotHeight))
+              labelX = xpos - CInt(0.5 * strSz.Width)
+              g.DrawString(Str, ft, tb, labelX, plotHeight)
 
             End If
 
@@ -531,17 +531,17 @@ Public Class CBenchChart
 
         Dim i As Integer
         Dim xpos As Single
-        Dim ypos As Single
+        Dim labelX As Single
         Dim Str As String
         Dim strSz As Size
         For i = iFrMin To iFrMax Step dt
           xpos = CSng(plotStartX + (plotWidth * ((i - iFrMin) / iFrDif)))
-          g.DrawLine(Pens.Black, xpos, plotHeight, xpos, CSng(plotHeight + 2))
+          g.DrawLine(Pens.Black, xpos, plotHeight, xpos, plotHeight + 2)
 
           Str = Format(100 * (i / m_count), "0") & "%"
           strSz = TextRenderer.MeasureText(Str, ft)
-          ypos = xpos - CInt(0.5 * strSz.Width)
-          g.DrawString(Str, ft, tb, CSng(ypos), CSng(plotHeight))
+          labelX = xpos - CInt(0.5 * strSz.Width)
+          g.DrawString(Str, ft, tb, labelX, plotHeight)
         Next i
 
       End If
@@ -583,7 +583,6 @@ Public Class CBenchChart
       plotHeightMax = m_pic.Height - 3 * m_plotMarginY
 
       Dim capSz As Size
-      capSz = New Size(0, 0)
 
       ft = New Font("Small Fonts", 6.75!, FontStyle.Regular)
       tb = New SolidBrush(m_scheme.colorTextMain)
@@ -870,14 +869,14 @@ Public Class CBenchChart
 
   Public ReadOnly Property framesPerPixel() As Single
     Get
-      Dim step1 As Single
+      Dim perPixel As Single
       Try
-        step1 = CSng(m_dat.iFrMax - m_dat.iFrMin) / plotWidth
+        perPixel = CSng(m_dat.iFrMax - m_dat.iFrMin) / plotWidth
       Catch ex As Exception
         DebugAssert(False, "step")
-        step1 = 0.0F
+        perPixel = 0.0F
       End Try
-      Return step1
+      Return perPixel
     End Get
   End Property
 
@@ -898,11 +897,9 @@ Public Class CBenchChart
     End If
 
     Try
-      Dim r2 As PointF
       ' A frame with no stored position, such as one skipped on a ranked chart, raises an
       ' exception here and yields an empty point.
-      r2 = New PointF(m_plotX(frameNo), m_plotY(frameNo))
-      Return r2
+      Return New PointF(m_plotX(frameNo), m_plotY(frameNo))
     Catch ex As Exception
       r1 = New PointF
     End Try
@@ -1091,52 +1088,48 @@ Public Class CBenchChart
 
     'Definition: delta is negative if moving left, positive if moving right
     Dim frMax As Integer = m_file.count - 1
-    Dim ps, pm As Integer
     ' DeltaX is in frames: negative moves left, positive moves right. Both ends move by the same
     ' amount, so the window width is kept.
-    ps = m_dat.iFrMin + CInt(DeltaX)
-    pm = m_dat.iFrMax + CInt(DeltaX)
-
-    Dim a1 As Integer = ps
-    Dim a2 As Integer = pm
+    Dim newMin As Integer = m_dat.iFrMin + CInt(DeltaX)
+    Dim newMax As Integer = m_dat.iFrMax + CInt(DeltaX)
 
     ' Past the start, the window is pushed back to frame 0 and keeps its width. Past the end, it
     ' is pulled back so it ends on the last frame.
-    If a1 < 0 Then
-      a2 += (0 - a1)
+    If newMin < 0 Then
+      newMax += (0 - newMin)
 
-      If a2 > frMax Then
+      If newMax > frMax Then
         DebugAssert(False, "SetTranslateX: untested 2")
         Return 0.0F
       End If
 
-      a1 = 0
+      newMin = 0
 
-    ElseIf a2 > frMax Then
-      a1 -= (a2 - frMax)
+    ElseIf newMax > frMax Then
+      newMin -= (newMax - frMax)
 
-      If a1 < 0 Then
+      If newMin < 0 Then
         DebugAssert(False, "SetTranslateX: untested 3")
         Return 0.0F
       End If
 
-      a2 = frMax
+      newMax = frMax
     End If
 
-    m_dat.iFrMax = Math.Min(Math.Max(0, a2), m_file.count - 1)
-    m_dat.iFrMin = Math.Min(Math.Max(0, a1), m_file.count - 1)
+    m_dat.iFrMax = Math.Min(Math.Max(0, newMax), m_file.count - 1)
+    m_dat.iFrMin = Math.Min(Math.Max(0, newMin), m_file.count - 1)
     Me.xGetStats()
-    For Each cho In m_sisters
-      cho.visibleFrameMax = m_dat.iFrMax
-      cho.visibleFrameMin = m_dat.iFrMin
+    For Each sister In m_sisters
+      sister.visibleFrameMax = m_dat.iFrMax
+      sister.visibleFrameMin = m_dat.iFrMin
     Next
 
     If Not percentage Then
       ' Reports how far the requested end differs from the end actually applied.
-      Return a2 - m_dat.iFrMax
+      Return newMax - m_dat.iFrMax
     End If
 
-    Return CSng(a2 - m_dat.iFrMax) / (m_dat.iFrMax - m_dat.iFrMin)
+    Return CSng(newMax - m_dat.iFrMax) / (m_dat.iFrMax - m_dat.iFrMin)
 
   End Function
 
@@ -1149,13 +1142,13 @@ Public Class CBenchChart
 
       Return m_dat.rFpMax
     End Get
-    Set(ByVal velMax As Single)
+    Set(ByVal fpsMax As Single)
       If m_pType <> eChartTypes.ctFPS Then
         Throw New ArgumentException
       End If
 
       ' The fps top is held between YSCALE_FPS_MIN and YSCALE_FPS_MAX.
-      m_dat.rFpMax = Math.Min(Math.Max(YSCALE_FPS_MIN, velMax), YSCALE_FPS_MAX)
+      m_dat.rFpMax = Math.Min(Math.Max(YSCALE_FPS_MIN, fpsMax), YSCALE_FPS_MAX)
     End Set
   End Property
 
@@ -1167,19 +1160,19 @@ Public Class CBenchChart
 
       Return m_dat.rTmMax
     End Get
-    Set(ByVal δtMax As Double)
+    Set(ByVal timeMax As Double)
       If m_pType <> eChartTypes.ctTime AndAlso m_pType <> eChartTypes.ctRank Then
         Throw New ArgumentException
       End If
 
       ' The time top is held between the frame times of the highest and lowest allowed rates.
       m_dat.rTmMax = _
-      Math.Min(Math.Max(Fps2Time(YSCALE_FPS_MAX), δtMax), Fps2Time(YSCALE_FPS_MIN))
+      Math.Min(Math.Max(Fps2Time(YSCALE_FPS_MAX), timeMax), Fps2Time(YSCALE_FPS_MIN))
     End Set
   End Property
 
   Public Function SetZoomX(ByVal fFrCtr As Single, ByVal zoomIn As Boolean) As Single
-    Dim step1 As Single = zoomFactorX
+    Dim zoom As Single = zoomFactorX
 
     If zoomIn Then
 
@@ -1189,21 +1182,21 @@ Public Class CBenchChart
       End If
       ' Zooming in multiplies the factor by 4/3, so the window shrinks to 3/4. Example: 10000
       ' frames at factor 1, centre 5000 gives 7500 frames, from 1250 to 8750.
-      step1 = step1 * 4.0F / 3.0F
+      zoom = zoom * 4.0F / 3.0F
 
     Else
 
       If Not canZoomOutX Then
         Return zoomFactorX
       End If
-      step1 = step1 * 3.0F / 4.0F
+      zoom = zoom * 3.0F / 4.0F
 
     End If
 
-    If step1 > MAX_ZOOM_X Then
-      step1 = MAX_ZOOM_X
+    If zoom > MAX_ZOOM_X Then
+      zoom = MAX_ZOOM_X
 
-    ElseIf step1 < 1.0F Then
+    ElseIf zoom < 1.0F Then
       ' The whole file, on the sisters too.
       trimXMax = 1.0F
       trimXMin = 0.0F
@@ -1219,10 +1212,10 @@ Public Class CBenchChart
     End If
 
     Dim fFrDif As Single
-    fFrDif = fFrCount / step1
+    fFrDif = fFrCount / zoom
     'Stop at not less than barely 1:32
     If fFrDif < 32.0F Then
-      step1 *= (32.0! / fFrDif)
+      zoom *= (32.0! / fFrDif)
     End If
 
     Dim fofs1, fofs2 As Single
@@ -1256,9 +1249,9 @@ Public Class CBenchChart
 
     visibleFrameMin = Math.Min(Math.Max(0, CInt(fofs1)), frMax)
 
-    For Each cho In m_sisters
-      cho.visibleFrameMax = m_dat.iFrMax
-      cho.visibleFrameMin = m_dat.iFrMin
+    For Each sister In m_sisters
+      sister.visibleFrameMax = m_dat.iFrMax
+      sister.visibleFrameMin = m_dat.iFrMin
     Next
 
     ' Returns the new zoom factor, computed from the window actually applied after the shift and
@@ -1276,8 +1269,8 @@ Public Class CBenchChart
       ' sisters.
       percent = Math.Min(Math.Max(MIN_PERCENT_X, percent), 1.0F)
       Me.visibleFrameMax = CInt(percent * (m_file.count - 1))
-      For Each cho In m_sisters
-        cho.visibleFrameMax = Me.visibleFrameMax
+      For Each sister In m_sisters
+        sister.visibleFrameMax = Me.visibleFrameMax
       Next
     End Set
   End Property
@@ -1289,8 +1282,8 @@ Public Class CBenchChart
     Set(ByVal percent As Single)
       percent = Math.Min(Math.Max(MIN_PERCENT_X, percent), 1.0F)
       Me.visibleFrameMin = CInt(percent * (m_file.count - 1))
-      For Each cho In m_sisters
-        cho.visibleFrameMin = Me.visibleFrameMin
+      For Each sister In m_sisters
+        sister.visibleFrameMin = Me.visibleFrameMin
       Next
     End Set
   End Property
@@ -1314,7 +1307,7 @@ Public Class CBenchChart
     Set(ByVal percent As Single)
       ' The fraction is held between MIN_PERCENT_Y and 1000. The top is then kept slightly above
       ' the bottom.
-      percent = Math.Min(Math.Max(CSng(MIN_PERCENT_Y), percent), 1000.0F)
+      percent = Math.Min(Math.Max(MIN_PERCENT_Y, percent), 1000.0F)
       Dim usTime1, usTime2 As Single
 
       If m_pType = eChartTypes.ctTime OrElse m_pType = eChartTypes.ctRank Then
@@ -1420,8 +1413,8 @@ Public Class CBenchChart
 
       visibleFrameMax = Math.Min(fr2, m_count - 1)
 
-      For Each cho In m_sisters
-        cho.visibleFrameMax = m_dat.iFrMax
+      For Each sister In m_sisters
+        sister.visibleFrameMax = m_dat.iFrMax
       Next
     End Set
   End Property
@@ -1440,8 +1433,8 @@ Public Class CBenchChart
 
       visibleFrameMin = Math.Max(fr2, 0)
 
-      For Each cho In m_sisters
-        cho.visibleFrameMin = m_dat.iFrMin
+      For Each sister In m_sisters
+        sister.visibleFrameMin = m_dat.iFrMin
       Next
     End Set
   End Property
@@ -1458,11 +1451,10 @@ Public Class CBenchChart
       ElseIf m_undoListX.Count < 1 Then
         undoLastM = False
       Else
-        Dim x As TDat = m_undoListX.First.Value
         ' Both undo lists hold snapshots of this chart's own view, stamped from one counter that
         ' AddUndo raises after every push. The head with the higher serial is therefore the more
         ' recent change, and that is the one undone.
-        If x.iSerial > m_undoListY.First.Value.iSerial Then
+        If m_undoListX.First.Value.iSerial > m_undoListY.First.Value.iSerial Then
           undoLastM = True
         Else
           undoLastM = False
@@ -1475,8 +1467,8 @@ Public Class CBenchChart
 
         ' X snapshots are pushed on every sister at the same time as here, so popping each
         ' sister's X list keeps linked charts on the same frame window. Y changes stay local.
-        For Each cho In m_sisters
-          cho.Undo(True)
+        For Each sister In m_sisters
+          sister.Undo(True)
         Next
       Else
         m_dat = m_undoListY.First.Value

@@ -231,7 +231,7 @@ Public Class CBenchFile
             ' -1 marks that no frame has been kept yet.
             Dim lastFrameTime As Double = -1 '  time of previous frame, in ms
             Dim rTime As Double             '  time of this frame, in ms
-            Dim lDelta As Double = 0        '  difference in time between this frame and the prev frame
+            Dim rDelta As Double = 0        '  difference in time between this frame and the prev frame
             Dim iFrame As Integer = 0       '  current frame number
             Dim oProv As IFormatProvider = System.Globalization.CultureInfo.InvariantCulture
 
@@ -296,18 +296,18 @@ Public Class CBenchFile
                             ' Record the info, make sure it's sane, and move on
                             '
                             If lastFrameTime < 0 Then
-                                lDelta = 0
+                                rDelta = 0
                             Else
-                                lDelta = rTime - lastFrameTime
+                                rDelta = rTime - lastFrameTime
                                 ' Equal times are accepted as a zero delta. With
                                 ' IgnoreInvalidLines, a descending line is dropped and the
                                 ' previous time stays as the baseline.
-                                If lDelta < 0 Then
+                                If rDelta < 0 Then
                                     If IgnoreInvalidLines = True Then Continue While
                                     RaiseEvent ErrorMessage(sT_("%1 - file error (3) at line %2 (non-ascending value)", oFile.Name, .LineNumber))
                                     Return
                                 End If
-                                m_rDiffs.Add(lDelta)
+                                m_rDiffs.Add(rDelta)
                                 m_rTimes.Add(rTime)
                             End If
                             lastFrameTime = rTime
@@ -491,7 +491,7 @@ Public Class CBenchFile
             Dim sTime As String         'milliseconds since start, as a number string
             Dim lastFrameTime As Double = -1 '  time of previous frame, in ms
             Dim rTime As Double         '  time of this frame, in ms
-            Dim lDelta As Double = 0    '  difference in time between this frame and the prev frame
+            Dim rDelta As Double = 0    '  difference in time between this frame and the prev frame
             Dim iFrame As Integer = 0   '  current frame number
             Dim iLine As Integer = 0
             Dim oProv As IFormatProvider = System.Globalization.CultureInfo.InvariantCulture
@@ -526,14 +526,14 @@ Public Class CBenchFile
                         rTime = Double.Parse(sTime, oProv)
 
                         If lastFrameTime < 0 Then
-                            lDelta = 0
+                            rDelta = 0
                         Else
-                            lDelta = rTime - lastFrameTime
-                            If lDelta < 0 Then
+                            rDelta = rTime - lastFrameTime
+                            If rDelta < 0 Then
                                 RaiseEvent ErrorMessage(sT_("%1 - file error (31) at line %2 (non-ascending value)", oFile.Name, iLine))
                                 Return
                             End If
-                            m_rDiffs.Add(lDelta)
+                            m_rDiffs.Add(rDelta)
                             m_rTimes.Add(rTime)
                         End If
                         lastFrameTime = rTime

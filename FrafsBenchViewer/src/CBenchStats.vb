@@ -67,9 +67,9 @@ Public Class CBenchStats
             Dim rTime As Double = 0
             Dim rDiff As Double = 0
             Dim iRanksIdx As Integer = 0
-            For htm As Integer = m_iFrMin To m_iFrMax
-                rTime = .frameTime(htm)
-                rDiff = m_file(htm)
+            For iFr As Integer = m_iFrMin To m_iFrMax
+                rTime = .frameTime(iFr)
+                rDiff = m_file(iFr)
                 If rDiff > m_rDiffMax Then
                     m_rDiffMax = rDiff
                 End If
@@ -103,10 +103,10 @@ Public Class CBenchStats
         ' The index is count*0.99, rounded by CInt (to even at .5), then clamped to 0..count-1.
         ' Example: 250 frames give 247.5, rounded to 248; 100 frames give 99, which is the slowest
         ' frame.
-        m_r1PctTime = CDbl(m_rRanks(System.Math.Min(System.Math.Max(0, CInt(m_iCount * 0.99)), m_iCount - 1)))  ' 99% of frames are faster than this value
+        m_r1PctTime = m_rRanks(System.Math.Min(System.Math.Max(0, CInt(m_iCount * 0.99)), m_iCount - 1))  ' 99% of frames are faster than this value
         ' Example: 200 frames give 199.8, rounded to 200 and clamped to 199, which is the slowest
         ' frame.
-        m_r1PmilTime = CDbl(m_rRanks(System.Math.Min(System.Math.Max(0, CInt(m_iCount * 0.999)), m_iCount - 1)))  ' 99.9% of frames are faster than this value
+        m_r1PmilTime = m_rRanks(System.Math.Min(System.Math.Max(0, CInt(m_iCount * 0.999)), m_iCount - 1))  ' 99.9% of frames are faster than this value
         ' This is stored as a fraction from 0 to 1, not multiplied by 100: 5 long frames out of
         ' 200 give 0.025.
         m_fPctLong = CSng(m_iCountLong) / CSng(m_iCount) ' percentage of slow frames
@@ -225,7 +225,7 @@ Public Class CBenchStats
     ''' Each frame time is compared with this in the constructor, so it drives iCountLong and
     ''' fPctLong.
     ''' </summary>
-    Private m_rLongTime As Double = CDbl(BV_LONGTIME) ' exceeds this -> long frame
+    Private m_rLongTime As Double = BV_LONGTIME ' exceeds this -> long frame
     Private m_rRanks() As Double
     Private m_file As CBenchFile
 

@@ -12,7 +12,7 @@ Public Class CFrRingbuf(Of T)
 
     Public Sub New(Optional ByVal buffersize As Integer = eLimits.DFT_BUFFER_SIZE)
         ' Sizes below 3 are raised to 3.
-        If buffersize < CInt(eLimits.MIN_BUFFER_SIZE) Then buffersize = CInt(eLimits.MIN_BUFFER_SIZE)
+        If buffersize < eLimits.MIN_BUFFER_SIZE Then buffersize = eLimits.MIN_BUFFER_SIZE
         _count = 0
         _start = 0
         _size = CUInt(buffersize)

@@ -5,7 +5,7 @@ Option Compare Text
 Public Class CFrRingbuf_MouseEvents
     Inherits CFrRingbuf(Of TMouseEvents)
 
-    Public Sub New(Optional ByVal buffersize As Integer = CInt(eLimits.DFT_BUFFER_SIZE))
+    Public Sub New(Optional ByVal buffersize As Integer = eLimits.DFT_BUFFER_SIZE)
         ' base class c'tor
         MyBase.New(buffersize)
     End Sub

@@ -17,22 +17,22 @@ Partial Friend Class _frm_BenchViewer
                 Case eTimerActions.etNone
                 Case eTimerActions.etExploreBench
                     Dim elapsed As Long = m_stopwatch.ElapsedMilliseconds
-                    If elapsed >= m_stopwatch_time1 Then
+                    If elapsed >= m_stopwatch_due Then
                         .Timer1.Enabled = False
                         xExploreBench(False, True)
                         m_pAction = eTimerActions.etUpdateUI
                         .Timer1.Enabled = True
                         ' From here on the tick throttles UI updates: with elapsed at 100 ms and
                         ' TIMEOUT_UPDATE at 32, the next update runs no earlier than 132 ms.
-                        m_stopwatch_time1 = elapsed + TIMEOUT_UPDATE
+                        m_stopwatch_due = elapsed + TIMEOUT_UPDATE
                     End If
                 Case eTimerActions.etUpdateUI
                     Dim elapsed As Long = m_stopwatch.ElapsedMilliseconds
-                    If elapsed >= m_stopwatch_time1 Then
+                    If elapsed >= m_stopwatch_due Then
                         If Me.grpHScale.Visible AndAlso m_mouseMode = eMouseModes.trimX Then
                             xUpdateScaleFormValuesH()
                         End If
-                        m_stopwatch_time1 = elapsed + TIMEOUT_UPDATE
+                        m_stopwatch_due = elapsed + TIMEOUT_UPDATE
                     End If
                 Case Else
                     .Timer1.Enabled = False
@@ -119,7 +119,6 @@ Partial Friend Class _frm_BenchViewer
                 Dim c1 As Color = m_prefs.scheme.colorTextMain
                 Dim c2 As Color = m_prefs.scheme.colorTextLight
                 Dim msgsz As Size 'pixel dimensions of message
-                msgsz = New Size
                 font = New Font("Arial", 12, FontStyle.Bold)
                 brush = New SolidBrush(c2)
                 Dim s As String = WelcomeMessage
@@ -340,9 +339,7 @@ Partial Friend Class _frm_BenchViewer
             bm = New Bitmap(img)
 
             ' The bitmap can be disposed once the icon handle exists.
-            Dim ret As New Cursor(bm.GetHicon())
-
-            Return ret
+            Return New Cursor(bm.GetHicon())
         Catch ex As Exception
             DebugAssert(False, "Error in GetCursorFromImage: " & ex.Message)
             ' Callers always get a usable cursor, even on failure.

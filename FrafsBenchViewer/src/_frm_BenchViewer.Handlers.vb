@@ -133,7 +133,7 @@ Partial Class _frm_BenchViewer
             m_pAction = eTimerActions.etExploreBench
             ' The folder open is queued as a timer action due 500 ms from now instead of running
             ' inside Load.
-            m_stopwatch_time1 = m_stopwatch.ElapsedMilliseconds + TIMEOUT_EXPLORE
+            m_stopwatch_due = m_stopwatch.ElapsedMilliseconds + TIMEOUT_EXPLORE
         End If
     End Sub
 
@@ -443,12 +443,9 @@ Partial Class _frm_BenchViewer
             End If
             Dim average As CFrRingbuf_MouseEvents.TMouseEvents = m_bufMouse.Average()
 
-            Dim x_avg As Single = average.X
-            Dim y_avg As Single = average.Y
-            Dim pRectOld As eMouseRects = m_pRect
             ' The region is taken from the averaged pointer position, so small jitter at a margin
             ' edge does not flip the hover state.
-            m_pRect = xMouseRect(x_avg, y_avg)
+            m_pRect = xMouseRect(average.X, average.Y)
             xUpdateTooltip()
             Dim doRefresh As Boolean = False
             If m_showMouseRects Then

@@ -114,10 +114,9 @@ Partial Friend Class _frm_BenchViewer
         ' preferences dialog
         m_frmPlotOptions = New frmPlotOptions
 
-        Dim rnd As New ToolStripProfessionalRenderer(New CToolbarColors1)
         ' This renderer is set on ToolStripManager, so it applies to every ToolStrip in the
         ' program whose RenderMode is ManagerRenderMode, not just this form's.
-        ToolStripManager.Renderer = rnd
+        ToolStripManager.Renderer = New ToolStripProfessionalRenderer(New CToolbarColors1)
 
         ' init chart objects - okay to put this here since InitializeComponent has been called
         m_chtTime = New CBenchChart(CBenchChart.eChartTypes.ctTime, picTime, sT_("Time"))
@@ -265,7 +264,7 @@ Partial Friend Class _frm_BenchViewer
         With Me
             ' AndAlso makes sure initialized is only read when m_file exists. With no file loaded,
             ' both save and copy are disabled.
-            Dim b As Boolean = CBool(Not m_file Is Nothing AndAlso m_file.initialized)
+            Dim b As Boolean = Not m_file Is Nothing AndAlso m_file.initialized
 
             .ctxItemSaveChart.Enabled = b
             .ctxItemCopyChart.Enabled = b

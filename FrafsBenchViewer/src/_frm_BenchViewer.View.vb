@@ -204,8 +204,8 @@ Partial Friend Class _frm_BenchViewer
 
             ' The visibility before any change is kept so that closing a dialog can be detected at
             ' the end.
-            Dim hIsV As Boolean = .grpHScale.Visible
-            Dim vIsV As Boolean = .grpVScale.Visible
+            Dim hWasVisible As Boolean = .grpHScale.Visible
+            Dim vWasVisible As Boolean = .grpVScale.Visible
 
             '------------------
             ' don't change either if unspecified
@@ -268,7 +268,7 @@ Partial Friend Class _frm_BenchViewer
                 .AcceptButton = Me.btnEnter
                 ' The status is cleared only when a dialog was actually closed, so other status
                 ' text survives calls that change nothing.
-                If hIsV OrElse vIsV Then
+                If hWasVisible OrElse vWasVisible Then
                     xSetStatus("")
                 End If
             End If
@@ -280,8 +280,8 @@ Partial Friend Class _frm_BenchViewer
             ' so the window isn't permanently popped? other effects of the
             ' scale stuff work, so not a disabled timer
 
-            If (hIsV AndAlso Not Me.grpHScale.Visible) OrElse _
-                (vIsV AndAlso Not Me.grpVScale.Visible) Then
+            If (hWasVisible AndAlso Not Me.grpHScale.Visible) OrElse _
+                (vWasVisible AndAlso Not Me.grpVScale.Visible) Then
                 Me.m_chts(Me.m_pCht).pictureBoxCtl.Refresh()
             End If
 
@@ -393,7 +393,6 @@ Partial Friend Class _frm_BenchViewer
             Exit Sub
         End If
 
-        pt = m_bufMouse.PeekLast
         Dim pt2 As New PointF(pt.X, pt.Y)
         Dim ptData As PointF = pCht.FrameToPoint(frame)
         ' The hit box is 24 by 36 pixels, centred on the data point. The mouse must be within 12

@@ -64,7 +64,7 @@ Partial Friend Class _frm_BenchViewer
 
   Private Const MOUSELASTCOUNT = 8
 
-  Private m_stopwatch_time1 As Long
+  Private m_stopwatch_due As Long
 
   ''' <summary>
   ''' All timeouts here are in milliseconds. This 500 ms delay is twice the status timeout below.

@@ -108,7 +108,7 @@ Module modRecentFiles
         Dim bExists As Boolean         'file exists?
         Dim i As Integer, j As Integer  'counters
         Dim IsCurFile As Boolean
-        Dim numFiles As Integer
+        Dim k As Integer
         Dim curRecentFile As String
 
 
@@ -147,10 +147,10 @@ Module modRecentFiles
             ' 4, 3 and 2 are rewritten, then key 1 gets NewFile.
             If i <= nummenus Then    'file found, move higher entries down
                 j = nummenus
-                For numFiles = nummenus To 0 Step -1
+                For k = nummenus To 0 Step -1
                     'copy all entries between i and j to next higher entry
-                    If (i <> numFiles) Then
-                        SaveSetting(AppName, sSection, "RecentFile" & CStr(j + 1), CStr(menus.Item(numFiles).Tag))
+                    If (i <> k) Then
+                        SaveSetting(AppName, sSection, "RecentFile" & CStr(j + 1), CStr(menus.Item(k).Tag))
                         j = j - 1
                     End If
                 Next
@@ -168,8 +168,8 @@ Module modRecentFiles
 
         ' Menus are rebuilt from the settings. Paths no longer on disk are skipped, and j packs
         ' the visible items at the top.
-        For numFiles = 0 To menus.Count - 1
-            menus.Item(numFiles).Visible = False
+        For k = 0 To menus.Count - 1
+            menus.Item(k).Visible = False
         Next
 
         j = 0
