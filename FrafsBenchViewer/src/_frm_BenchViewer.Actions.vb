@@ -180,7 +180,7 @@ Partial Friend Class _frm_BenchViewer
                 xRefreshPicturebox(cht.pictureBoxCtl)
             End If
         Catch ex As Exception
-            DebugAssert(False, "unexpected error in xEditExtra: " & ex.Message)
+            DebugAssert(False, "unexpected error in xOptionsDialog: " & ex.Message)
         Finally
             Timer1.Enabled = timerwasenabled
 
@@ -521,7 +521,7 @@ Partial Friend Class _frm_BenchViewer
                 xDrawWelcomeMsg(g, sT_("Drop a Fraps 'frametimes.csv' file on me to begin! %n"), sT_("(use ""Explore Fraps benchmark folder"" button)"))
             Else
                 If Not .initialized Then
-                    DebugAssert(False, "xDrawChart: not initialized")
+                    DebugAssert(False, "xPaintHandler: not initialized")
                 Else
                     xRenderChart(m_chts(m_pCht), g)
                 End If

@@ -1,5 +1,5 @@
 '
-' frmBenchViewer.vb
+' _frm_BenchViewer
 '
 ' Chart viewer for Fraps temporal benchmark files.
 '
@@ -16,7 +16,7 @@
 '   Stage 2: if default chart is not currently showing, re-draws in high quality GDI+ 
 '     The purpose of this is to avoid needless redraws of the chart.
 '
-' User options are saved/loaded in the modPrefs module.
+' User options are saved/loaded by the CPrefs class.
 '
 '
 Imports System.Drawing.Printing
